@@ -1,0 +1,66 @@
+Partial Class ApplicationForm
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents btoStart As System.Windows.Forms.Button
+    Friend WithEvents txtINFO As System.Windows.Forms.TextBox
+    Friend WithEvents chkShowLog As System.Windows.Forms.CheckBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents tpJobBoxExport As System.Windows.Forms.TabPage
+    Friend WithEvents btoCopyDBCredentials As Button
+    Private WithEvents cboSqlDatabaseJobBox As ComboBox
+    Private WithEvents Label7 As Label
+    Private WithEvents chkSqlIntegratedSecurityJobBox As CheckBox
+    Private WithEvents lblMetadata As Label
+    Private WithEvents Label9 As Label
+    Private WithEvents txtJobnameJobBox As TextBox
+    Private WithEvents txtSqlPasswordJobBox As TextBox
+    Private WithEvents txtSqlUserJobBox As TextBox
+    Private WithEvents txtSqlServerJobBox As TextBox
+    Private WithEvents Label10 As Label
+    Private WithEvents Label11 As Label
+    Private WithEvents Label12 As Label
+    Private WithEvents Label13 As Label
+    Private WithEvents Label14 As Label
+    Private WithEvents tpDatabaseExport As TabPage
+    Private WithEvents cboSqlDatabase As ComboBox
+    Private WithEvents Label15 As Label
+    Private WithEvents chkSqlIntegratedSecurity As CheckBox
+    Private WithEvents txtLogCircularReferences As TextBox
+    Friend WithEvents txtSqlPassword As TextBox
+    Friend WithEvents txtSqlUser As TextBox
+    Private WithEvents txtSqlServer As TextBox
+    Private WithEvents chkLogCircularReferences As CheckBox
+    Private WithEvents Label6 As Label
+    Private WithEvents Label5 As Label
+    Private WithEvents Label4 As Label
+    Private WithEvents Label3 As Label
+    Private WithEvents tpCsvExport As TabPage
+    Private WithEvents txtScanPath As TextBox
+    Private WithEvents txtErrorCSVFile As TextBox
+    Private WithEvents Label2 As Label
+    Friend WithEvents btoDocumentPath As Button
+    Friend WithEvents tabApplications As TabControl
+    Friend WithEvents tabSOLIDWORKS As TabPage
+    Friend WithEvents Label8 As Label
+    Private WithEvents btoViewDrawingsRevisionTable As Button
+    Friend WithEvents chkSWDrawingsRevisionTable As CheckBox
+    Friend WithEvents lblSWPoolFolder As Label
+    Private WithEvents txtSWPoolfolder As TextBox
+    Private WithEvents txtSWRevisonTableCSVFile As TextBox
+    Friend WithEvents chkSWAssemblies As CheckBox
+    Friend WithEvents chkSWParts As CheckBox
+    Friend WithEvents chkSOLIDWORKS As CheckBox
+    Friend WithEvents chkSWDrawings As CheckBox
+    Friend WithEvents lblFilter As Label
+    Friend WithEvents TXTSWPropertiesFilter As TextBox
+    Private WithEvents chkWithReferences As CheckBox
+    Private WithEvents btoViewReferences As Button
+    Private WithEvents chkWithDocProperties As CheckBox
+    Private WithEvents chkSWForUpgradePool As CheckBox
+    Friend WithEvents chkWithDocVersion As CheckBox
+    Private WithEvents btoViewConfigurations As Button
+    Private WithEvents txtReferenceCSVFile As TextBox
+    Private WithEvents txtConfigurationNamesCSVFile As TextBox
+    Private WithEvents txtPropertiesCSVFile As TextBox
+
+End Class

@@ -25,6 +25,4 @@ Partial Class ApplicationForm
         Rootpath = 0
         DraggedFiles = 1
     End Enum
-
-    Private Delegate Sub ChangeComboBoxTextDelegate(sender As System.Windows.Forms.ComboBox, txt As String)
 End Class

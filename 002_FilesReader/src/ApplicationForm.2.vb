@@ -98,7 +98,7 @@ Partial Public Class ApplicationForm
         chkGetAllConfigurationnames.Checked = My.Settings.SWWithConfigurations
         chkWithDocVersion.Checked = My.Settings.SWWithVersions
         chkExtractBitmap.Checked = My.Settings.SWWithPreView
-        chkExtractBitmap.Checked = My.Settings.SWWithCutlistItems
+        chkWithDocCutListItems.Checked = My.Settings.SWWithCutlistItems
         _referencesFilenameInventor = Application.StartupPath & "\InvDocReferences.csv"
         _propertiesFilenameInventor = Application.StartupPath & "\InvDocProperties.csv"
         _versionFilenameInventor = Application.StartupPath & "\InvDocVersions.csv"
@@ -158,6 +158,8 @@ Partial Public Class ApplicationForm
         My.Settings.SWPropertiesFilter = TXTSWPropertiesFilter.Text
         My.Settings.SWWithConfigurations = chkGetAllConfigurationnames.Checked
         My.Settings.SWWithVersions = chkWithDocVersion.Checked
+        My.Settings.SWWithPreView = chkExtractBitmap.Checked
+        My.Settings.SWWithCutlistItems = chkWithDocCutListItems.Checked
         My.Settings.ScanInventor = chkInventor.Checked
         My.Settings.InvWithReferences = chkWithReferencesInventor.Checked
         My.Settings.InvPropertiesFilter = txtINVPropertiesFilter.Text
@@ -416,7 +418,7 @@ Partial Public Class ApplicationForm
                 checkResult = DbCheckOrCreate(create, SOLROTIATools.Database.SolrotiaTool.None, txtSqlServer.Text, ActDatabase, chkSqlIntegratedSecurity.Checked, txtSqlUser.Text, txtSqlPassword.Text)
 
             Case CurrentControl Is cboSqlDatabaseJobBox
-                checkResult = DbCheckOrCreate(create, SOLROTIATools.Database.SolrotiaTool.JobBox, txtSqlServerJobBox.Text, ActDatabase, chkSqlIntegratedSecurityJobBox.Checked, txtSqlUserJobBox.Text, txtSqlPasswordJobBox.Text)
+                checkResult = DbCheckOrCreate(create, SOLROTIATools.Database.SolrotiaTool.JobBoxServer, txtSqlServerJobBox.Text, ActDatabase, chkSqlIntegratedSecurityJobBox.Checked, txtSqlUserJobBox.Text, txtSqlPasswordJobBox.Text)
 
         End Select
 
@@ -439,7 +441,7 @@ Partial Public Class ApplicationForm
     End Sub
 
     ''' <summary>
-    ''' Returns True only for Result.Work. Every other result, including any value not listed below,
+    ''' Returns True only for Result.Ok. Every other result, including any value not listed below,
     ''' leaves the default False. Failures are logged and shown; a successful check stays silent,
     ''' while a successful create is announced.
     ''' </summary>
@@ -458,32 +460,32 @@ Partial Public Class ApplicationForm
             ' LocalDb values exactly, with a case-sensitive comparison. Otherwise Nothing is
             ' passed.
             If server.Equals(SOLROTIATools.Standard.LocalDb.Server) AndAlso database.Equals(SOLROTIATools.Standard.LocalDb.Database) Then
-                LoMsg = SOLROTIATools.Database.Message.NameLocalDb
+                LoMsg = SOLROTIATools.Database.Message.QuietCreate
             End If
             LiResult = SOLROTIATools.Database.Check(server, database, integratedSecurity, user, password, tool, LoMsg, LiExp)
         End If
 
         Dim LoErrMsg As String
         Select Case LiResult
-            Case SOLROTIATools.Database.Result.ErrorSql
+            Case SOLROTIATools.Database.Result.ConnectionFailed
                 ' ?. yields an empty message part when no exception came back, so the text is
                 ' still shown.
                 LoErrMsg = $"Error connecting to server: {LiExp?.Message}"
                 Log(LoErrMsg)
                 MsgBox(LoErrMsg, MsgBoxStyle.Critical, "Database")
-            Case SOLROTIATools.Database.Result.ErrorDb
+            Case SOLROTIATools.Database.Result.DatabaseCouldNotCreated
                 LoErrMsg = $"Error creating database: {LiExp?.Message}"
                 Log(LoErrMsg)
                 MsgBox(LoErrMsg, MsgBoxStyle.Critical, "Database")
-            Case SOLROTIATools.Database.Result.ErrorTable
+            Case SOLROTIATools.Database.Result.TablesCouldNotCreated
                 LoErrMsg = $"Error creating tables: {LiExp?.Message}"
                 Log(LoErrMsg)
                 MsgBox(LoErrMsg, MsgBoxStyle.Critical, "Database")
-            Case SOLROTIATools.Database.Result.DbNotFound
+            Case SOLROTIATools.Database.Result.DatabaseNotExists
                 LoErrMsg = $"Database '{database}' does not exists."
                 Log(LoErrMsg)
                 MsgBox(LoErrMsg, MsgBoxStyle.Critical, "Database")
-            Case SOLROTIATools.Database.Result.Work
+            Case SOLROTIATools.Database.Result.Ok
                 DbCheckOrCreate = True
                 If create Then
                     Dim LoCreatestr = $"Database '{database}' successfully created."

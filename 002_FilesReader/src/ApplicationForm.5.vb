@@ -218,7 +218,7 @@ Partial Public Class ApplicationForm
         Next
 
         ' The export stops here when this check returns False.
-        If Not DbCheckOrCreate(False, SOLROTIA.FrameWork.Common.SOLROTIATools.Database.SolrotiaTool.FilesReader,
+        If Not DbCheckOrCreate(False, SOLROTIA.FrameWork.Common.SOLROTIATools.Database.SolrotiaTool.TempDb,
                         txtSqlServer.Text, cboSqlDatabase.Text, chkSqlIntegratedSecurity.Checked, txtSqlUser.Text, txtSqlPassword.Text) Then Exit Sub
 
         ' Each pass empties every FilesReader table before DatabaseExportClass loads that pass's

@@ -422,6 +422,7 @@ case_else:
         ''' </summary>
         <Flags()>
         Public Enum SolrotiaTool As Integer
+            None = -1
             All = 0
 
             JobBoxServer = 1

@@ -8,6 +8,11 @@
 '                   key with an empty value. Entries keep their order.
 ' Which sections and keys each CAD system reads is written at the top of its stand-in and in the
 ' README. A path that is not rooted is taken relative to the document's folder.
+' SOLIDWORKS documents (SwDocumentMgr/, details there): [Document] version=; [CustomProperties] and
+' [ConfigurationProperties:CONF] name=value[|type[|linked to]]; [Configuration:CONF] bom=;
+' [Component:CONF] file= configuration= suppressed= excluded= virtual=, one per instance;
+' [ExternalReference] file= virtual= modified=, one per reference; [CutListItem:CONF] name=
+' quantity= and properties; [RevisionTable:NAME] row=cell|cell|...; [Preview] png=<Base64>.
 Namespace CadStandIn
 
     Public Class CadSection

@@ -461,7 +461,7 @@ Partial Public Class ApplicationForm
 
 										' Each name is matched as "NAME;" without regard to case,
 										' e.g. filter "Title" becomes "Title;".
-										If Not _SWPropertiesFilter.Contains(";") Then _SWPropertiesFilter &= ";"
+										If Not _SWPropertiesFilter.EndsWith(";") Then _SWPropertiesFilter &= ";"
 
 										For Each stProperty In stProperties
 											If _SWPropertiesFilter.ToUpper.Contains(stProperty.Name.ToString.ToUpper & ";") Or _SWPropertiesFilter = ";" Or _SWPropertiesFilter.Length = 0 Then

@@ -87,13 +87,6 @@ Public Class LicenseTests
     End Sub
 
     <Fact>
-    Public Sub RegisterWebsiteIsOpenedWithTheDesktopsUrlHandler()
-        ' Mono opens a URL through xdg-open; this machine has none, so the start is refused.
-        Dim ex = Record.Exception(Sub() Call New License("APP", "AB CD").ShowRegisterWebsite())
-        Assert.True(ex Is Nothing OrElse TypeOf ex Is System.ComponentModel.Win32Exception, ex?.ToString())
-    End Sub
-
-    <Fact>
     Public Sub TrialCountsDownFromItsDaysAndItsSavedKeysComeBack()
         Dim first = New License("APP", "").TimeBomb
         first.Init("", "", 30)

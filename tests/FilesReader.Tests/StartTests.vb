@@ -28,13 +28,35 @@ Public Class StartTests
     <InlineData("")>
     <InlineData("/no/such/folder")>
     Public Sub StartOnTheCsvTabRefusesAnEmptyOrMissingFolder(folder As String)
+        Global.FilesReader.My.MySettings.Default.ScanPath = folder
         Dim frm As New ApplicationForm()
         frm.Show()
-        Ctl(Of TextBox)(frm, "txtScanPath").Text = folder
+        Dim allFiles = Ctl(Of TextBox)(frm, "txtAllDocumentsCSVFile").Text
+        File.Delete(allFiles)
         Dim message = NextMessage()
         Ctl(Of Button)(frm, "btoStart").PerformClick()
         Assert.Equal("Please select an existing folder.", message())
-        Assert.False(File.Exists(Ctl(Of TextBox)(frm, "txtAllDocumentsCSVFile").Text))
+        Assert.False(File.Exists(allFiles))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub TheFolderButtonOpensAFolderDialogWhoseChoiceBecomesTheScanPath()
+        Dim chosen = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "chosen-scan")).FullName
+        Global.FilesReader.My.MySettings.Default.ScanPath = chosen
+        Dim frm As New ApplicationForm()
+        frm.Show()
+        Ctl(Of Button)(frm, "btoStart").Enabled = False
+        Dim dialog As String = Nothing
+        WhenOpen("DialogForm", Sub(d)
+                                   dialog = d.Text
+                                   d.AcceptButton.PerformClick()
+                               End Sub)
+        Ctl(Of Button)(frm, "btoDocumentPath").PerformClick()
+        Assert.Equal("Browse For Folder", dialog)
+        ' The dialog opens on the scan folder; OK keeps it, with the "\" the code appends.
+        Assert.Equal(chosen & "\", Ctl(Of TextBox)(frm, "txtScanPath").Text)
+        Assert.True(Ctl(Of Button)(frm, "btoStart").Enabled)
         frm.Close()
     End Sub
 

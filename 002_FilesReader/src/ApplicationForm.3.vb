@@ -20,19 +20,21 @@ Partial Public Class ApplicationForm
 
     'SolidEdge Dateien
 
-    Private Sub InitLogFiles()
+    Private Function InitLogFiles() As Boolean
         ' The prompt appears only when one of the four main SOLIDWORKS logs or the
-        ' references-with-configuration log already exists. Otherwise the else branch writes every
-        ' log without asking.
+        ' references-with-configuration log already exists. Otherwise every log is written with its
+        ' header without asking. Cancel returns False, so the caller analyses nothing.
+        Dim myMsgBoxResult = MsgBoxResult.Yes
         If Not (Not System.IO.File.Exists(_allDocumentFiles) AndAlso Not System.IO.File.Exists(_referencesFilename) AndAlso Not System.IO.File.Exists(_propertiesFilename) AndAlso Not System.IO.File.Exists(_versionFilename)) _
             OrElse System.IO.File.Exists(_referencesWithConfFilename) Then
 
-            Dim myMsgBoxResult = MsgBox("Do you want to overwrite the last logfiles?" + vbCrLf +
+            myMsgBoxResult = MsgBox("Do you want to overwrite the last logfiles?" + vbCrLf +
                                         "If you choose >>No<<:  New information will be appended to" + _
                                         " the last logfiles!" + vbCrLf +
                                         "If you choose >>>Yes<<, the last logfiles will be overwritten!",
                    MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Information,
                    "Overwrite Logfiles?")
+        End If
 
             ' Only Yes rewrites the logs with header rows. Any other answer except Cancel leaves
             ' the existing files as they are.
@@ -50,47 +52,26 @@ Partial Public Class ApplicationForm
                 FileHandler.WriteASCIIFileUTF8(_errorFilename, False, """FullFilename"";""Errormessage""")
                 'Solidedge Logfiles anlegen
                 FileHandler.WriteASCIIFileUTF8(_referencesFilenameSolidedge, False, """FullParentFilename"";""FullChildFilename"";""ReferenceStatus"";""ReferenceType"";""ModificationDate""")
-                FileHandler.WriteASCIIFileUTF8(_propertiesFilenameSolidedge, False, """FullFilename"";""VariableName"";""Configurationname;"";""VariableValue""""Error_Flag"";""Comment"";")
+                FileHandler.WriteASCIIFileUTF8(_propertiesFilenameSolidedge, False, """FullFilename"";""VariableName"";""Configurationname;"";""VariableValue"";""Error_Flag"";""Comment"";")
                 FileHandler.WriteASCIIFileUTF8(_versionFilenameSolidedge, False, """FullFilename"";""Release""")
 
                 'Inventor Logfiles anlegen
                 FileHandler.WriteASCIIFileUTF8(_referencesFilenameInventor, False, """FullParentFilename"";""FullChildFilename"";""Existing"";""SearchFound""")
-                FileHandler.WriteASCIIFileUTF8(_propertiesFilenameInventor, False, """FullFilename"";""VariableName"";""Configurationname;"";""VariableValue""""Error_Flag"";""Comment"";")
+                FileHandler.WriteASCIIFileUTF8(_propertiesFilenameInventor, False, """FullFilename"";""VariableName"";""Configurationname;"";""VariableValue"";""Error_Flag"";""Comment"";")
                 FileHandler.WriteASCIIFileUTF8(_versionFilenameInventor, False, """FullFilename"";""InventorRelease""")
                 FileHandler.WriteASCIIFileUTF8(_iFactoryFilenameInventor, False, """FullFilename"";""IsiFactory""")
             ElseIf myMsgBoxResult = MsgBoxResult.Cancel Then
-                Exit Sub
+                Return False
             End If
-        Else
-            'Solidedge Logfiles anlegen
-            FileHandler.WriteASCIIFileUTF8(_referencesFilenameSolidedge, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_propertiesFilenameSolidedge, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_versionFilenameSolidedge, False, Nothing)
-
-            'Inventor Logfiles anlegen
-            FileHandler.WriteASCIIFileUTF8(_referencesFilenameInventor, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_propertiesFilenameInventor, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_versionFilenameInventor, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_iFactoryFilenameInventor, False, Nothing)
-
-            'Solidworks Logfiles anlegen
-            FileHandler.WriteASCIIFileUTF8(_allDocumentFiles, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_referencesFilename, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_referencesWithConfFilename, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_propertiesFilename, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_versionFilename, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_configurationsFilename, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_revisiontableFilename, False, Nothing)
-            FileHandler.WriteASCIIFileUTF8(_errorFilename, False, Nothing)
-        End If
-    End Sub
+        Return True
+    End Function
 
     ''' <param name="SearchPattern">Analysesearchpattern.DraggedFiles or Analysesearchpattern.Rootpath</param>
     Private Sub CsvExport(ByVal SearchPattern As Analysesearchpattern)
         ' The title is reset at the start of a run and replaced with the finish text once the
         ' search succeeds.
         Me.Text = "FilesReader"
-        InitLogFiles()
+        If Not InitLogFiles() Then Exit Sub
         Select Case SearchPattern
             Case Analysesearchpattern.DraggedFiles
             Case Analysesearchpattern.Rootpath

@@ -45,6 +45,8 @@ Partial Public Class ApplicationForm
 			If filebasename = "_SLDDRW" Then filext = ".SLDDRW"
 
 			_SWPropertiesFilter = TXTSWPropertiesFilter.Text
+			_InvPropertiesFilter = txtINVPropertiesFilter.Text
+			_SEPropertiesFilter = txtSEPropertiesFilter.Text
 			' An empty filter becomes ";". The property loop below treats ";" as "write every
 			' property".
 			If _SWPropertiesFilter.Length = 0 Then _SWPropertiesFilter = ";"
@@ -71,13 +73,12 @@ Partial Public Class ApplicationForm
 								If chkWithPropertiesSolidEdge.Checked Then
 
 									.Filename = Filename
-									.Load()
+									If Not .Load() Then Throw New Exception(.ErrorMessage)
 									AllpropertiesSEFP = .GetAllProperties()
 									For Each stproperty In AllpropertiesSEFP
 										' This is a case-sensitive substring test on the filter
-										' text. A match at index 0 does not count. An empty filter
-										' lets every property through.
-										If _SEPropertiesFilter.IndexOf(stproperty.Name) > 0 Or _SEPropertiesFilter.Length = 0 Then
+										' text. An empty filter lets every property through.
+										If _SEPropertiesFilter.IndexOf(stproperty.Name) >= 0 Or _SEPropertiesFilter.Length = 0 Then
 
 											' Fields are quoted and quotes inside the name and
 											' value are doubled. The configuration and the two
@@ -109,11 +110,13 @@ Partial Public Class ApplicationForm
 							With SERevMgr
 
 								.ErrorMessage = ""
-								' References come from the temp path built above, not from
-								' Filename.
+								' References come from a copy at the temp path built above,
+								' not from Filename.
+								FileHandler.FileCopy(Filename, SEFilename)
 								.Filename = SEFilename
 								.Load()
 								FoundReferences = .GetXRefstoHashtable(arrFiles, mainFolder)
+								FileHandler.FileDelete(SEFilename)
 
 								If .ErrorMessage.Length <> 0 Then
 									AddError(Filename, .ErrorMessage)
@@ -216,9 +219,9 @@ Partial Public Class ApplicationForm
 									SEProperty = .GetAllProperties()
 									For Each stProperty In SEProperty
 										' A filter of 0 or 1 characters writes every property.
-										' Otherwise the same index-0 rule as the Solid Edge filter
+										' Otherwise the same substring test as the Solid Edge filter
 										' applies.
-										If _InvPropertiesFilter.IndexOf(stProperty.Name) > 0 Or _InvPropertiesFilter.Length < 2 Then
+										If _InvPropertiesFilter.IndexOf(stProperty.Name) >= 0 Or _InvPropertiesFilter.Length < 2 Then
 
 											FileHandler.WriteASCIIFileUTF8(_propertiesFilenameInventor, True, Chr(34) & Filename & Chr(34) & ";" & Chr(34) & Replace(stProperty.Name, Chr(34), Chr(34) & Chr(34)) & Chr(34) & ";" & Chr(34) & stProperty.Configuration & Chr(34) & ";" & Chr(34) & Replace(stProperty.Value, Chr(34), Chr(34) & Chr(34)) & Chr(34))
 											log(vbTab & stProperty.Name & "@" & stProperty.Configuration & "=" & stProperty.Value, False, _ShowInfo)

@@ -503,7 +503,7 @@ Partial Public Class ApplicationForm
         Dim aryFiles() As String = DirectCast(e.Data.GetData(DataFormats.FileDrop, True), String())
         ' Log files are initialised once per drop, before any file is analysed. Each file is
         ' passed its own folder.
-        InitLogFiles()
+        If Not InitLogFiles() Then Exit Sub
         For Each sFile As String In aryFiles
             AnalyseFile(sFile, Nothing, Path.GetDirectoryName(sFile))
         Next
@@ -610,7 +610,11 @@ Partial Public Class ApplicationForm
 
 
     Private Sub btoViewCutlistItems_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btoViewCutListItems.Click
-        System.Diagnostics.Process.Start(txtCutListItemsCSVFile.Text)
+        Try
+            System.Diagnostics.Process.Start(txtCutListItemsCSVFile.Text)
+        Catch exc As Exception
+            MsgBox(exc.Message, MsgBoxStyle.Critical)
+        End Try
     End Sub
 
     Private Sub tabSOLIDWORKS_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabSOLIDWORKS.Click

@@ -675,9 +675,7 @@ Public Class InvApprenticeServer
                     foundInSearchPath = False
                     ' Search folders are tried only when the recorded path is missing, and the
                     ' first folder holding a file of the same name wins.
-                    If exist = False Then
-                        ' SearchPathsINV being Nothing throws here, but only for a missing
-                        ' reference; that ends the scan and the method returns False.
+                    If exist = False AndAlso SearchPathsINV IsNot Nothing Then
                         For i As Integer = 0 To SearchPathsINV.Length - 1
                             Dim Onepath As String = SearchPathsINV(i)
                             Dim OnefileName As String = Path.GetFileName(ref)

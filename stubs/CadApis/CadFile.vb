@@ -13,6 +13,10 @@
 ' [Component:CONF] file= configuration= suppressed= excluded= virtual=, one per instance;
 ' [ExternalReference] file= virtual= modified=, one per reference; [CutListItem:CONF] name=
 ' quantity= and properties; [RevisionTable:NAME] row=cell|cell|...; [Preview] png=<Base64>.
+' Inventor documents (Inventor/): [Document] Version= Factory=True; [Properties:SET] name=value, SET
+' e.g. "Inventor Summary Information"; [References] one referenced path per line.
+' Solid Edge documents (SolidEdge/): [Properties:SET] name=value, SET e.g. "SummaryInformation",
+' "Custom"; [References] one linked full path per line; [Preview] png=<Base64>.
 Namespace CadStandIn
 
     Public Class CadSection

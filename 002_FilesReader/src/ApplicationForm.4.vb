@@ -45,8 +45,6 @@ Partial Public Class ApplicationForm
 			If filebasename = "_SLDDRW" Then filext = ".SLDDRW"
 
 			_SWPropertiesFilter = TXTSWPropertiesFilter.Text
-			_InvPropertiesFilter = txtINVPropertiesFilter.Text
-			_SEPropertiesFilter = txtSEPropertiesFilter.Text
 			' An empty filter becomes ";". The property loop below treats ";" as "write every
 			' property".
 			If _SWPropertiesFilter.Length = 0 Then _SWPropertiesFilter = ";"

@@ -26,14 +26,19 @@ Public Class CsvExportTests
                 field.SetValue(_form, Path.Combine(_out, value.Substring(Application.StartupPath.Length + 1)))
             End If
         Next
-        GetType(ApplicationForm).GetField("_folderName", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_form, _scan)
+        SetField("_folderName", _scan)
         For Each box In {_form.chkInventor, Find(Of CheckBox)("chkWithReferencesInventor"), Find(Of CheckBox)("chkWithDocPropertiesInventor"), _form.chkWithDocVersionInventor,
                          _form.chkIsIFactory, _form.chkSolidEdge, Find(Of CheckBox)("chkWithPropertiesSolidEdge"), Find(Of CheckBox)("chkWithReferencesSolidEdge")}
             box.Checked = False
             box.Checked = True
         Next
-        _form.txtINVPropertiesFilter.Text = ""
-        _form.txtSEPropertiesFilter.Text = ""
+        SetField("_InvPropertiesFilter", "")
+        SetField("_SEPropertiesFilter", "")
+    End Sub
+
+    ''' <summary>Sets what Init reads from the settings: the scan folder and the (read-only) property filters.</summary>
+    Private Sub SetField(name As String, value As String)
+        GetType(ApplicationForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(_form, value)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -188,8 +193,8 @@ Public Class CsvExportTests
         MakeFolder()
         _form.chkIsIFactory.Checked = False
         Find(Of CheckBox)("chkWithReferencesSolidEdge").Checked = False
-        _form.txtINVPropertiesFilter.Text = "Part Number;Description"
-        _form.txtSEPropertiesFilter.Text = "Title;Material"
+        SetField("_InvPropertiesFilter", "Part Number;Description")
+        SetField("_SEPropertiesFilter", "Title;Material")
         Start()
 
         Assert.Equal({"Part Number", "Description"}, Csv("InvDocProperties.csv").Skip(1).Select(Function(l) l.Split(";"c)(1).Trim(""""c)).Distinct())

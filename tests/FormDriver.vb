@@ -1,5 +1,8 @@
 Imports System.Windows.Forms
 
+' The forms are modal and share Mono's one list of open forms, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Answers the program's modal boxes from the test's own message loop.</summary>
 Friend Module FormDriver
 
@@ -16,8 +19,12 @@ Friend Module FormDriver
     End Sub
 
     ''' <summary>A control of the form by its designer name, private ones too.</summary>
+    Friend Function Ctl(f As Form, name As String) As Control
+        Return f.Controls.Find(name, True).Single()
+    End Function
+
     Friend Function Ctl(Of T As Control)(f As Form, name As String) As T
-        Return CType(f.Controls.Find(name, True).Single(), T)
+        Return CType(Ctl(f, name), T)
     End Function
 
     ''' <summary>Mono's message box keeps its text in this field.</summary>

@@ -2,8 +2,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports FilesReader
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' CSV export (Start on the CSV Export tab), dropped files and the view buttons, on Inventor and
 ''' Solid Edge stand-in documents written under a temp folder for each test. The window's output

@@ -1,33 +1,6 @@
 Imports System.Windows.Forms
 Imports SOLROTIA.FrameWork.Common
 
-' The dialogs are modal and share Mono's one list of open forms, so the tests run one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
-''' <summary>Drives the library's modal dialogs from a timer that ticks inside their modal loop.</summary>
-Friend Module FormDriver
-    ''' <summary>Once a visible form named formName is open, runs act on it.</summary>
-    Friend Sub WhenOpen(formName As String, act As Action(Of Form))
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = formName)
-                               If f Is Nothing Then Return
-                               t.Stop()
-                               act(f)
-                           End Sub
-        t.Start()
-    End Sub
-
-    Friend Function Ctl(f As Form, name As String) As Control
-        Return f.Controls.Find(name, True).Single()
-    End Function
-
-    ''' <summary>Mono's message box keeps its text in this field.</summary>
-    Friend Function MessageText(f As Form) As String
-        Return f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
-    End Function
-End Module
-
 Public Class SplashAboutTests
 
     <Fact>

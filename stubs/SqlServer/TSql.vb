@@ -4,8 +4,9 @@
 ' dropped); CONVERT, OBJECT_ID, COLUMNPROPERTY, sysobjects, sys.objects and sys.databases become
 ' SQLite expressions and temporary tables; UPDATE ... FROM ... INNER JOIN becomes SQLite's
 ' UPDATE ... FROM. Tables keep SQL Server's column types as their declared types, text columns
-' compare case-insensitively (collation CI) like SQL Server's default collation, IDENTITY becomes
-' INTEGER PRIMARY KEY AUTOINCREMENT, and ALTER TABLE rebuilds the table.
+' compare case-insensitively (collation CI) like SQL Server's default collation, (n)(var)char(n)
+' columns refuse longer values, IDENTITY becomes INTEGER PRIMARY KEY AUTOINCREMENT, and ALTER TABLE
+' rebuilds the table.
 Imports System.Text.RegularExpressions
 
 ''' <summary>A result column with the SQL Server type the client is told.</summary>
@@ -82,6 +83,9 @@ Friend Class TableDef
             Dim rowid = c.Identity AndAlso PkCols.Count = 1 AndAlso PkCols(0).Equals(c.Name, StringComparison.OrdinalIgnoreCase)
             Dim s = Q(c.Name) & " " & If(rowid, "INTEGER", c.Type & If(IsText(c.Type), " COLLATE CI", ""))
             If c.NotNull AndAlso Not rowid Then s &= " NOT NULL"
+            ' SQL Server refuses a longer value (error 8152) rather than keeping it.
+            Dim size = Regex.Match(c.Type, "^n?(var)?char\((\d+)\)$")
+            If size.Success Then s &= " CHECK (length(" & Q(c.Name) & ") <= " & size.Groups(2).Value & ")"
             If c.DefaultSql IsNot Nothing Then s &= " DEFAULT (" & c.DefaultSql & ")"
             If rowid Then s &= " CONSTRAINT " & Q(PkName) & " PRIMARY KEY AUTOINCREMENT"
             parts.Add(s)
@@ -320,6 +324,17 @@ Friend Class SqlSession
         Return list.Where(Function(x) x.Count > 0).ToList()
     End Function
 
+    ''' <summary>Index of the word outside parentheses, or -1.</summary>
+    Private Shared Function TopLevel(t As List(Of Tok), word As String) As Integer
+        Dim depth = 0
+        For j = 0 To t.Count - 1
+            If t(j).Sym("(") Then depth += 1
+            If t(j).Sym(")") Then depth -= 1
+            If depth = 0 AndAlso t(j).Is(word) Then Return j
+        Next
+        Return -1
+    End Function
+
     ''' <summary>The last part of a name such as [dbo].[Table] starting at i.</summary>
     Private Shared Function NameAt(t As List(Of Tok), ByRef i As Integer) As String
         Dim name = t(i).Text
@@ -382,9 +397,7 @@ Friend Class SqlSession
             If i < t.Count AndAlso (t(i).Kind = "w"c OrElse t(i).Kind = "i"c) AndAlso Not t(i).Is("INNER") AndAlso Not t(i).Is("JOIN") AndAlso Not t(i).Is("ON") Then aliasName = t(i).Text : i += 1
             refs.Add({table, aliasName})
         End While
-        For j = Math.Max(onAt, 0) To t.Count - 1
-            If t(j).Is("WHERE") Then whereAt = j : Exit For
-        Next
+        If TopLevel(t, "WHERE") > onAt Then whereAt = TopLevel(t, "WHERE")
         Dim own = refs.FirstOrDefault(Function(r) r(1).Equals(target, StringComparison.OrdinalIgnoreCase))
         If own Is Nothing OrElse refs.Count <> 2 OrElse onAt < 0 Then Throw New SqlFault(102, "Incorrect syntax near 'FROM'.")
         Dim other = refs.First(Function(r) r IsNot own)
@@ -553,7 +566,7 @@ Friend Class SqlSession
 
     Private Function Dml(t As List(Of Tok)) As SqlResult
         Dim kind = t(0).Text.ToUpperInvariant(), sql As String
-        Dim fromAt = If(kind = "UPDATE", t.FindIndex(Function(x) x.Is("FROM")), -1)
+        Dim fromAt = If(kind = "UPDATE", TopLevel(t, "FROM"), -1)
         If fromAt > 0 Then
             sql = UpdateFrom(t, fromAt)
         ElseIf kind = "INSERT" AndAlso Not t(1).Is("INTO") Then
@@ -714,6 +727,7 @@ Friend Class SqlSession
         If m.Success Then Return New SqlFault(207, $"Invalid column name '{m.Groups(1).Value}'.")
         m = Regex.Match(msg, "NOT NULL constraint failed: (\w+)\.(\w+)")
         If m.Success Then Return New SqlFault(515, $"Cannot insert the value NULL into column '{m.Groups(2).Value}', table '{m.Groups(1).Value}'; column does not allow nulls. INSERT fails.")
+        If msg.Contains("CHECK constraint failed") Then Return New SqlFault(8152, "String or binary data would be truncated.")
         m = Regex.Match(msg, "UNIQUE constraint failed: (\w+)")
         If m.Success Then Return New SqlFault(2627, $"Violation of PRIMARY KEY constraint. Cannot insert duplicate key in object 'dbo.{m.Groups(1).Value}'.", 14)
         Return New SqlFault(If(msg.Contains("syntax error"), 102, 50000), msg.Replace(vbCr, " ").Replace(vbLf, " "))

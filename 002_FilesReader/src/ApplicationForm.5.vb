@@ -295,7 +295,7 @@ Partial Public Class ApplicationForm
 
             If dbUtil.Execute(sqlstring) = -2 Then Exit Sub
 
-            sqlstring = "If  EXISTS(Select * FROM sysobjects WHERE name='PK_MetaData' and xtype='PK')ALTER TABLE [dbo].[MetaData] ADD  CONSTRAINT [PK_MetaData] PRIMARY KEY CLUSTERED (" & vbTab & "[GUID] ASC," & vbTab & "[DPSGUID] ASC) WITH (PAD_INDEX = OFF, STATISTICS_NORECOMPUTE = OFF, SORT_IN_TEMPDB = OFF, IGNORE_DUP_KEY = OFF, ONLINE = OFF, ALLOW_ROW_LOCKS = ON, ALLOW_PAGE_LOCKS = ON, OPTIMIZE_FOR_SEQUENTIAL_KEY = OFF) ON [PRIMARY]"
+            sqlstring = "If NOT EXISTS(Select * FROM sysobjects WHERE name='PK_MetaData' and xtype='PK')ALTER TABLE [dbo].[MetaData] ADD  CONSTRAINT [PK_MetaData] PRIMARY KEY CLUSTERED (" & vbTab & "[GUID] ASC," & vbTab & "[DPSGUID] ASC) WITH (PAD_INDEX = OFF, STATISTICS_NORECOMPUTE = OFF, SORT_IN_TEMPDB = OFF, IGNORE_DUP_KEY = OFF, ONLINE = OFF, ALLOW_ROW_LOCKS = ON, ALLOW_PAGE_LOCKS = ON, OPTIMIZE_FOR_SEQUENTIAL_KEY = OFF) ON [PRIMARY]"
 
             If dbUtil.Execute(sqlstring) = -2 Then Exit Sub
 

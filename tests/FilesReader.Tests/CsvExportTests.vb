@@ -18,12 +18,7 @@ Public Class CsvExportTests
 
     Public Sub New()
         _form.Show()
-        For Each field In GetType(ApplicationForm).GetFields(BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static)
-            Dim value = TryCast(field.GetValue(_form), String)
-            If value IsNot Nothing AndAlso value.StartsWith(Application.StartupPath & "\") Then
-                field.SetValue(_form, Path.Combine(_out, value.Substring(Application.StartupPath.Length + 1)))
-            End If
-        Next
+        WriteOutputsTo(_form, _out)
         SetField("_folderName", _scan)
         For Each box In {_form.chkInventor, Find(Of CheckBox)("chkWithReferencesInventor"), Find(Of CheckBox)("chkWithDocPropertiesInventor"), _form.chkWithDocVersionInventor,
                          _form.chkIsIFactory, _form.chkSolidEdge, Find(Of CheckBox)("chkWithPropertiesSolidEdge"), Find(Of CheckBox)("chkWithReferencesSolidEdge")}

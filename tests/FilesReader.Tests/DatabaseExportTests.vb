@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports FilesReader
 Imports SOLROTIA.FrameWork.Common.SOLROTIATools
@@ -33,12 +32,7 @@ Public Class DatabaseWindow
         Doc("Bolt.SLDPRT") : Doc("Plate.SLDPRT")
         Global.FilesReader.My.MySettings.Default.ScanPath = Scan
         Form.Show()
-        For Each field In GetType(ApplicationForm).GetFields(BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static)
-            Dim value = TryCast(field.GetValue(Form), String)
-            If value IsNot Nothing AndAlso value.StartsWith(Application.StartupPath & "\") Then
-                field.SetValue(Form, Path.Combine(Out, value.Substring(Application.StartupPath.Length + 1)))
-            End If
-        Next
+        WriteOutputsTo(Form, Out)
         Form.chkInventor.Checked = False : Form.chkSolidEdge.Checked = False
         Dim checked = {"chkSOLIDWORKS", "chkSWParts", "chkSWAssemblies", "chkSWDrawings", "chkWithReferences", "chkWithDocVersion", "chkWithDocProperties",
                        "chkGetAllConfigurationnames", "chkSWDrawingsRevisionTable"}

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports FilesReader
 
@@ -50,12 +49,7 @@ Public Class SolidWorksFolder
         File.Delete(PreviewFile("Bracket.SLDPRT"))
         Global.FilesReader.My.MySettings.Default.ScanPath = Scan
         Form.Show()
-        For Each field In GetType(ApplicationForm).GetFields(BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static)
-            Dim value = TryCast(field.GetValue(Form), String)
-            If value IsNot Nothing AndAlso value.StartsWith(Application.StartupPath & "\") Then
-                field.SetValue(Form, Path.Combine(Out, value.Substring(Application.StartupPath.Length + 1)))
-            End If
-        Next
+        WriteOutputsTo(Form, Out)
         For Each name In {"chkInventor", "chkSolidEdge"}
             Ctl(Of CheckBox)(Form, name).Checked = False
         Next

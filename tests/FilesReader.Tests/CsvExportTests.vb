@@ -20,8 +20,8 @@ Public Class CsvExportTests
         _form.Show()
         WriteOutputsTo(_form, _out)
         SetField("_folderName", _scan)
-        For Each box In {_form.chkInventor, Find(Of CheckBox)("chkWithReferencesInventor"), Find(Of CheckBox)("chkWithDocPropertiesInventor"), _form.chkWithDocVersionInventor,
-                         _form.chkIsIFactory, _form.chkSolidEdge, Find(Of CheckBox)("chkWithPropertiesSolidEdge"), Find(Of CheckBox)("chkWithReferencesSolidEdge")}
+        For Each box In {_form.chkInventor, Ctl(Of CheckBox)(_form, "chkWithReferencesInventor"), Ctl(Of CheckBox)(_form, "chkWithDocPropertiesInventor"), _form.chkWithDocVersionInventor,
+                         _form.chkIsIFactory, _form.chkSolidEdge, Ctl(Of CheckBox)(_form, "chkWithPropertiesSolidEdge"), Ctl(Of CheckBox)(_form, "chkWithReferencesSolidEdge")}
             box.Checked = False
             box.Checked = True
         Next
@@ -38,10 +38,6 @@ Public Class CsvExportTests
         _form.Dispose()
         Directory.Delete(_root, True)
     End Sub
-
-    Private Function Find(Of T As Control)(name As String) As T
-        Return CType(_form.Controls.Find(name, True).Single(), T)
-    End Function
 
     Private Function Doc(relative As String, ParamArray lines As String()) As String
         Dim full = Path.Combine(_scan, relative)
@@ -78,8 +74,8 @@ Public Class CsvExportTests
     End Sub
 
     Private Sub Start()
-        _form.CtrlTab.SelectedTab = Find(Of TabPage)("tpCsvExport")
-        Find(Of Button)("btoStart").PerformClick()
+        _form.CtrlTab.SelectedTab = Ctl(Of TabPage)(_form, "tpCsvExport")
+        Ctl(Of Button)(_form, "btoStart").PerformClick()
     End Sub
 
     Private Sub Drop(ParamArray files As String())
@@ -143,7 +139,7 @@ Public Class CsvExportTests
     Public Sub EachViewButtonOfAMissingFileEndsInAMessageBox()
         Dim shown As New List(Of String)
         _form.chkSOLIDWORKS.Checked = True
-        Dim csvTab = Find(Of TabPage)("tpCsvExport")
+        Dim csvTab = Ctl(Of TabPage)(_form, "tpCsvExport")
         For Each page In {csvTab, _form.tabSOLIDWORKS, _form.tabInventor, _form.tabSE, _form.tabOther}
             _form.CtrlTab.SelectedTab = csvTab
             If page IsNot csvTab Then _form.tabApplications.SelectedTab = page
@@ -185,7 +181,7 @@ Public Class CsvExportTests
     Public Sub OptionsAndPropertyFiltersOfTheInventorAndSolidEdgeTabsDecideWhatIsWritten()
         MakeFolder()
         _form.chkIsIFactory.Checked = False
-        Find(Of CheckBox)("chkWithReferencesSolidEdge").Checked = False
+        Ctl(Of CheckBox)(_form, "chkWithReferencesSolidEdge").Checked = False
         SetField("_InvPropertiesFilter", "Part Number;Description")
         SetField("_SEPropertiesFilter", "Title;Material")
         Start()
@@ -207,8 +203,8 @@ Public Class CsvExportTests
         Assert.Equal({Q(frame, S("bolt.ipt"), "True", ""), Q(frame, S("washer.ipt"), "False", "")},
                      Csv("InvDocReferences.csv").Skip(1).OrderBy(Function(l) l, StringComparer.Ordinal))
 
-        Find(Of CheckBox)("chkINVforUpgradePool").Checked = True
-        Find(Of TextBox)("txtINVPoolfolder").Text = "/no/such/folder;" & pool
+        Ctl(Of CheckBox)(_form, "chkINVforUpgradePool").Checked = True
+        Ctl(Of TextBox)(_form, "txtINVPoolfolder").Text = "/no/such/folder;" & pool
         AnswerNextMessage(DialogResult.Yes)
         Start()
         Assert.Contains(Q(frame, S("washer.ipt"), "False", pool & "\washer.ipt", ""), Csv("InvDocReferences.csv"))

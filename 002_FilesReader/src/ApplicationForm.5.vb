@@ -133,8 +133,8 @@ Partial Public Class ApplicationForm
     Private Sub DatabaseExport()
 
         Dim sqlstring As System.String
-        ' sqlFiles, sqlRef and sqlVersion are filled in step, so one index picks the same CAD
-        ' system's files across them.
+        ' The five lists are filled in step, so one index picks the same CAD system's files across
+        ' them. Inventor and Solid Edge write no revision-table or configuration file: "" there.
         Dim sqlFiles As New List(Of String)
         Dim sqlRef As New List(Of String)
         Dim sqlVersion As New List(Of String)
@@ -153,12 +153,16 @@ Partial Public Class ApplicationForm
             sqlFiles.Add(Me._propertiesFilenameInventor)
             sqlRef.Add(Me._referencesFilenameInventor)
             sqlVersion.Add(Me._versionFilenameInventor)
+            sqlRevision.Add("")
+            sqlConf.Add("")
         End If
 
         If chkSEImport.Checked Then
             sqlFiles.Add(Me._propertiesFilenameSolidedge)
             sqlRef.Add(Me._referencesFilenameSolidedge)
             sqlVersion.Add(Me._versionFilenameSolidedge)
+            sqlRevision.Add("")
+            sqlConf.Add("")
         End If
 
         Log("", True, True)
@@ -221,6 +225,12 @@ Partial Public Class ApplicationForm
         If Not DbCheckOrCreate(False, SOLROTIA.FrameWork.Common.SOLROTIATools.Database.SolrotiaTool.TempDb,
                         txtSqlServer.Text, cboSqlDatabase.Text, chkSqlIntegratedSecurity.Checked, txtSqlUser.Text, txtSqlPassword.Text) Then Exit Sub
 
+        ' ParentChild is emptied once, so it gathers the references of this export's passes only;
+        ' MetaData is emptied on each pass, as each pass inserts every selected system's documents.
+        sqlstring = "DELETE FROM ParentChild"
+
+        If dbUtil.Execute(sqlstring) = -2 Then Exit Sub
+
         ' Each pass empties every FilesReader table before DatabaseExportClass loads that pass's
         ' files, so the tables hold only what the latest pass loaded.
         For index As Integer = 0 To sqlFiles.Count - 1
@@ -281,6 +291,12 @@ Partial Public Class ApplicationForm
             Log("DELETE FilesReader_RevisionTable")
 
             sqlstring = String.Format("DELETE FROM FilesReader_RevisionTable ")
+
+            If dbUtil.Execute(sqlstring) = -2 Then Exit Sub
+
+            Log("DELETE MetaData")
+
+            sqlstring = "DELETE FROM MetaData"
 
             If dbUtil.Execute(sqlstring) = -2 Then Exit Sub
 

@@ -52,6 +52,10 @@ Public Class DatabaseExportClass
                             ' number that starts at 1 for the first data line; for example, the
                             ' third data line gets 3.
                             columns(columns.Length - 1) = rownummer
+                        ElseIf columns.Length = dttable.Columns.Count AndAlso columns(columns.Length - 1) = "" Then
+                            ' A line that ends with ";" (Solid Edge properties) gives an empty
+                            ' field after its last value; it is no value for the ID column.
+                            ReDim Preserve columns(columns.Length - 2)
                         End If
                         dttable.Rows.Add(columns)
                     End While
@@ -78,8 +82,9 @@ Public Class DatabaseExportClass
 
 
     ''' <summary>
-    ''' The six CSV tables are loaded first, and the first failure stops the export before anything
-    ''' else runs. MetaData and ParentChild must both be filled before Sort reads them. Errors after
+    ''' The six CSV tables are loaded first (an empty revision-table or configurations file name is
+    ''' skipped), and the first failure stops the export before anything else runs. MetaData and
+    ''' ParentChild must both be filled before Sort reads them. Errors after
     ''' loading are logged and appended to errorFilename.
     ''' </summary>
     Public Sub DatabaseExport(ByVal frm As ApplicationForm, ByVal sqlUtil As SqlUtil, ByVal allDocumentFiles As String, ByVal propertiesFilename As String, ByVal referencesFilename As String, ByVal VersionsFilename As String, ByVal RevisionTableFilename As String, ByVal ConfigurationsFilename As String, ByVal logCircularReferences As Boolean, ByVal logCircularReferencesFile As String, ByVal errorFilename As String)
@@ -92,8 +97,8 @@ Public Class DatabaseExportClass
         If TableExport(frm, sqlUtil, "FilesReader_References", referencesFilename, dtResult) = False Then Exit Sub
         If TableExport(frm, sqlUtil, "FilesReader_Versions", VersionsFilename, Nothing) = False Then Exit Sub
         If TableExport(frm, sqlUtil, "FilesReader_Properties", propertiesFilename, Nothing) = False Then Exit Sub
-        If TableExport(frm, sqlUtil, "FilesReader_RevisionTable", RevisionTableFilename, Nothing) = False Then Exit Sub
-        If TableExport(frm, sqlUtil, "FilesReader_Configurations", ConfigurationsFilename, Nothing) = False Then Exit Sub
+        If RevisionTableFilename <> "" AndAlso TableExport(frm, sqlUtil, "FilesReader_RevisionTable", RevisionTableFilename, Nothing) = False Then Exit Sub
+        If ConfigurationsFilename <> "" AndAlso TableExport(frm, sqlUtil, "FilesReader_Configurations", ConfigurationsFilename, Nothing) = False Then Exit Sub
 
         Try
 
@@ -669,9 +674,10 @@ Public Class DatabaseExportClass
 
     ''' <summary>
     ''' Binary search over row 1 (the child) of the pair array for an exact match. Returns the
-    ''' column index, or -1. Row 1 must be sorted ascending in the order the &lt; comparison below
-    ''' uses. The ORDER BY on the child column and the order-keeping compaction in Sort provide
-    ''' this. An empty array (upper bound -1) finds nothing.
+    ''' column index, or -1. Row 1 is sorted as the server's ORDER BY on the child column sorts,
+    ''' without case (SQL Server's default collation), so the comparison below ignores case too; the
+    ''' order-keeping compaction in Sort keeps that order. An empty array (upper bound -1) finds
+    ''' nothing.
     ''' </summary>
     Private Function FindChild(ByVal sArr(,) As String, ByVal child As String) As Integer
 
@@ -695,7 +701,7 @@ Public Class DatabaseExportClass
                     Return c
                 End If
 
-                If child < str Then
+                If String.Compare(child, str, StringComparison.InvariantCultureIgnoreCase) < 0 Then
                     max = c
                 Else
                     min = c
@@ -771,7 +777,7 @@ Public Class DatabaseExportClass
 
                 End If
 
-                If child < str Then
+                If String.Compare(child, str, StringComparison.InvariantCultureIgnoreCase) < 0 Then
                     max = c
                 Else
                     min = c

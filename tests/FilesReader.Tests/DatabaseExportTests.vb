@@ -23,19 +23,20 @@ Public Class DatabaseWindow
 
     Public Sub New()
         ' Top holds Sub and Inner, Sub holds Inner; the drawing shows Top; LoopA and LoopB hold each other.
-        Doc("Top.SLDASM", "Sub.SLDASM", "Inner.SLDASM", "Bolt.SLDPRT")
-        Doc("Sub.SLDASM", "Inner.SLDASM", "Plate.SLDPRT")
-        Doc("Inner.SLDASM", "Bolt.SLDPRT")
-        Doc("Top.SLDDRW", "Top.SLDASM")
-        Doc("LoopA.SLDASM", "LoopB.SLDASM")
-        Doc("LoopB.SLDASM", "LoopA.SLDASM")
-        Doc("Bolt.SLDPRT") : Doc("Plate.SLDPRT")
+        Doc(Scan, "Top.SLDASM", "Sub.SLDASM", "Inner.SLDASM", "Bolt.SLDPRT")
+        Doc(Scan, "Sub.SLDASM", "Inner.SLDASM", "Plate.SLDPRT")
+        Doc(Scan, "Inner.SLDASM", "Bolt.SLDPRT")
+        Doc(Scan, "Top.SLDDRW", "Top.SLDASM")
+        Doc(Scan, "LoopA.SLDASM", "LoopB.SLDASM")
+        Doc(Scan, "LoopB.SLDASM", "LoopA.SLDASM")
+        Doc(Scan, "Bolt.SLDPRT") : Doc(Scan, "Plate.SLDPRT")
         Global.FilesReader.My.MySettings.Default.ScanPath = Scan
         Form.Show()
         WriteOutputsTo(Form, Out)
-        Form.chkInventor.Checked = False : Form.chkSolidEdge.Checked = False
+        ' Inventor and Solid Edge are read too; Scan holds SOLIDWORKS documents only.
         Dim checked = {"chkSOLIDWORKS", "chkSWParts", "chkSWAssemblies", "chkSWDrawings", "chkWithReferences", "chkWithDocVersion", "chkWithDocProperties",
-                       "chkGetAllConfigurationnames", "chkSWDrawingsRevisionTable"}
+                       "chkGetAllConfigurationnames", "chkSWDrawingsRevisionTable", "chkInventor", "chkWithReferencesInventor", "chkWithDocPropertiesInventor",
+                       "chkWithDocVersionInventor", "chkSolidEdge", "chkWithPropertiesSolidEdge", "chkWithReferencesSolidEdge"}
         For Each name In checked.Concat({"chkWithReferencesAndConfigurations", "chkWithDocCutListItems", "chkExtractBitmap", "chkSWForUpgradePool"})
             Ctl(Of CheckBox)(Form, name).Checked = checked.Contains(name)
         Next
@@ -47,10 +48,32 @@ Public Class DatabaseWindow
         Form.chkSWXImport.Checked = True : Form.chkInvImport.Checked = False : Form.chkSEImport.Checked = False
     End Sub
 
-    ''' <summary>A stand-in document with its external references (in the same folder).</summary>
-    Private Sub Doc(name As String, ParamArray references As String())
-        File.WriteAllLines(Path.Combine(Scan, name), {"CAD STAND-IN DOCUMENT", "[Document]", "version=14000"}.Concat(
+    ''' <summary>A SOLIDWORKS stand-in document with its external references (in the same folder).</summary>
+    Public Shared Sub Doc(folder As String, name As String, ParamArray references As String())
+        File.WriteAllLines(Path.Combine(folder, name), {"CAD STAND-IN DOCUMENT", "[Document]", "version=14000"}.Concat(
                            references.SelectMany(Function(r) {"[ExternalReference]", "file=" & r, "modified=2024-05-01 10:00:00"})))
+    End Sub
+
+    ''' <summary>
+    ''' The CSV export of a new folder that make fills, then act; after it the CSV export of Scan
+    ''' again, with the SOLIDWORKS import alone, as the other tests expect.
+    ''' </summary>
+    Public Sub WithScanOf(make As Action(Of String), act As Action)
+        Dim folder = Directory.CreateDirectory(Path.Combine(Root, Guid.NewGuid().ToString("N"))).FullName
+        make(folder)
+        Try
+            ScanFolder(folder)
+            act()
+        Finally
+            Form.chkSWXImport.Checked = True : Form.chkInvImport.Checked = False : Form.chkSEImport.Checked = False
+            ScanFolder(Scan)
+        End Try
+    End Sub
+
+    Private Sub ScanFolder(folder As String)
+        GetType(ApplicationForm).GetField("_folderName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Form, folder)
+        Answer(DialogResult.Yes)
+        StartOn("tpCsvExport")
     End Sub
 
     Public Sub StartOn(tab As String)
@@ -200,6 +223,84 @@ Public Class DatabaseExportTests
         File.Move(allFiles & ".away", allFiles)
         Assert.Equal({"SQL Server is empty", "SQL Database is empty", "SQL User is empty", $"The file ""{allFiles}"" for All Documents does Not exists."}, said)
         Assert.Empty(DatabaseWindow.Query(db, "SELECT name FROM sys.objects WHERE name LIKE 'FilesReader%'").Rows)
+    End Sub
+
+    ''' <summary>A stand-in document of any CAD system.</summary>
+    Private Shared Sub Cad(folder As String, name As String, ParamArray lines As String())
+        File.WriteAllLines(Path.Combine(folder, name), {"CAD STAND-IN DOCUMENT"}.Concat(lines))
+    End Sub
+
+    Private Shared Sub AssertLevels(database As String, expected As Dictionary(Of String, Object))
+        Dim levels = DatabaseExportTests.Levels(database)
+        Assert.Equal(expected, expected.Keys.ToDictionary(Function(k) k, Function(k) levels(k)))
+    End Sub
+
+    <Fact>
+    Public Sub EachTickedSystemsPassLoadsItsOwnCsvFilesAndItsDocumentsGetTheLevelsOfTheirOwnReferences()
+        _w.WithScanOf(
+            Sub(f)
+                DatabaseWindow.Doc(f, "Top.SLDASM", "Bolt.SLDPRT") : DatabaseWindow.Doc(f, "Bolt.SLDPRT")
+                Dim inv = {"[Document]", "Version=2024", "[Properties:Inventor Summary Information]", "Title=T", "[Properties:Inventor User Defined Properties]",
+                           "[Properties:Design Tracking Properties]", "Part Number=P-1", "[References]"}
+                Cad(f, "frame.idw", inv.Concat({"frame.iam"}).ToArray()) : Cad(f, "frame.iam", inv.Concat({"sub.iam", "plate.ipt"}).ToArray())
+                Cad(f, "sub.iam", inv.Concat({"plate.ipt"}).ToArray()) : Cad(f, "plate.ipt", inv)
+                Dim se = {"[Properties:SummaryInformation]", "Title=T", "[Properties:Custom]", "Finish=Painted", "[Properties:ProjectInformation]",
+                          "[Properties:MechanicalModeling]", "[References]"}
+                Cad(f, "bracket.par", se) : Cad(f, "frame.asm", se.Concat({Path.Combine(f, "bracket.par")}).ToArray())
+            End Sub,
+            Sub()
+                Dim inventor As New Dictionary(Of String, Object) From {{"frame.idw", 1}, {"frame.iam", 2}, {"sub.iam", 3}, {"plate.ipt", 999}}
+                _w.Form.chkSWXImport.Checked = False : _w.Form.chkInvImport.Checked = True
+                Dim db = _w.Exported()
+                For Each pair In {"Properties", "References", "Versions"}
+                    Assert.Equal(_w.CsvRows($"InvDoc{pair}.csv"), DatabaseWindow.Query(db, "SELECT * FROM FilesReader_" & pair).Rows.Count)
+                Next
+                AssertLevels(db, inventor)
+                ' All three: the tables keep the last pass's (Solid Edge) files, the levels come from every pass.
+                _w.Form.chkSWXImport.Checked = True : _w.Form.chkSEImport.Checked = True
+                _w.ExportTo(db)
+                For Each pair In {"Properties", "References", "Versions"}
+                    Assert.Equal(_w.CsvRows($"SEDoc{pair}.csv"), DatabaseWindow.Query(db, "SELECT * FROM FilesReader_" & pair).Rows.Count)
+                Next
+                inventor.Add("Top.SLDASM", 1) : inventor.Add("Bolt.SLDPRT", 999)
+                AssertLevels(db, inventor)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnExportsLevelsComeFromTheDocumentsAndReferencesOfItsOwnCsvFilesOnly()
+        Dim db = _w.Exported(), log = Path.Combine(_w.Out, "CircularReferences.txt")
+        Ctl(Of CheckBox)(_w.Form, "chkLogCircularReferences").Checked = True
+        _w.ExportTo(db)
+        Assert.Equal(8, DatabaseWindow.Query(db, "SELECT * FROM MetaData").Rows.Count)
+        Assert.Contains(Path.Combine(_w.Scan, "LoopA.SLDASM"), File.ReadAllText(log))
+        _w.WithScanOf(
+            Sub(f)
+                DatabaseWindow.Doc(f, "top2.sldasm", "mid2.sldasm") : DatabaseWindow.Doc(f, "mid2.sldasm", "low2.sldasm")
+                DatabaseWindow.Doc(f, "low2.sldasm", "p2.sldprt") : DatabaseWindow.Doc(f, "p2.sldprt")
+            End Sub,
+            Sub()
+                _w.ExportTo(db)
+                Assert.Equal(New Dictionary(Of String, Object) From {{"top2.sldasm", 1}, {"mid2.sldasm", 2}, {"low2.sldasm", 3}, {"p2.sldprt", 999}}, Levels(db))
+                Assert.Equal({4, 3}, {"MetaData", "ParentChild"}.Select(Function(t) DatabaseWindow.Query(db, "SELECT * FROM " & t).Rows.Count))
+                Assert.Equal("", File.ReadAllText(log))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NamesThatDifferInCaseAreSearchedInTheOrderOfTheServer()
+        _w.WithScanOf(
+            Sub(f)
+                DatabaseWindow.Doc(f, "Top.SLDASM", "SubA.sldasm") : DatabaseWindow.Doc(f, "SubA.sldasm", "Bolt.SLDPRT", "Plate.SLDPRT")
+                DatabaseWindow.Doc(f, "Top.SLDDRW", "Top.SLDASM")
+                DatabaseWindow.Doc(f, "CycA.SLDASM", "cycB.sldasm") : DatabaseWindow.Doc(f, "cycB.sldasm", "CycA.SLDASM")
+                DatabaseWindow.Doc(f, "Bolt.SLDPRT") : DatabaseWindow.Doc(f, "Plate.SLDPRT")
+            End Sub,
+            Sub()
+                Assert.Equal(New Dictionary(Of String, Object) From {
+                    {"Top.SLDDRW", 0}, {"Top.SLDASM", 1}, {"SubA.sldasm", 2}, {"Bolt.SLDPRT", 999}, {"Plate.SLDPRT", 999}, {"CycA.SLDASM", 3}, {"cycB.sldasm", 3}},
+                    Levels(_w.Exported()))
+            End Sub)
     End Sub
 
 End Class

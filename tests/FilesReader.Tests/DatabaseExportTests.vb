@@ -252,16 +252,17 @@ Public Class DatabaseExportTests
                 Dim inventor As New Dictionary(Of String, Object) From {{"frame.idw", 1}, {"frame.iam", 2}, {"sub.iam", 3}, {"plate.ipt", 999}}
                 _w.Form.chkSWXImport.Checked = False : _w.Form.chkInvImport.Checked = True
                 Dim db = _w.Exported()
-                For Each pair In {"Properties", "References", "Versions"}
-                    Assert.Equal(_w.CsvRows($"InvDoc{pair}.csv"), DatabaseWindow.Query(db, "SELECT * FROM FilesReader_" & pair).Rows.Count)
-                Next
+                Dim loadedFrom = Sub(system As String)
+                                     For Each table In {"Properties", "References", "Versions"}
+                                         Assert.Equal(_w.CsvRows($"{system}Doc{table}.csv"), DatabaseWindow.Query(db, "SELECT * FROM FilesReader_" & table).Rows.Count)
+                                     Next
+                                 End Sub
+                loadedFrom("Inv")
                 AssertLevels(db, inventor)
                 ' All three: the tables keep the last pass's (Solid Edge) files, the levels come from every pass.
                 _w.Form.chkSWXImport.Checked = True : _w.Form.chkSEImport.Checked = True
                 _w.ExportTo(db)
-                For Each pair In {"Properties", "References", "Versions"}
-                    Assert.Equal(_w.CsvRows($"SEDoc{pair}.csv"), DatabaseWindow.Query(db, "SELECT * FROM FilesReader_" & pair).Rows.Count)
-                Next
+                loadedFrom("SE")
                 inventor.Add("Top.SLDASM", 1) : inventor.Add("Bolt.SLDPRT", 999)
                 AssertLevels(db, inventor)
             End Sub)

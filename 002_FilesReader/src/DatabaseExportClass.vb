@@ -52,9 +52,11 @@ Public Class DatabaseExportClass
                             ' number that starts at 1 for the first data line; for example, the
                             ' third data line gets 3.
                             columns(columns.Length - 1) = rownummer
-                        ElseIf columns.Length = dttable.Columns.Count AndAlso columns(columns.Length - 1) = "" Then
-                            ' A line that ends with ";" (Solid Edge properties) gives an empty
-                            ' field after its last value; it is no value for the ID column.
+                        ElseIf columns.Length <= dttable.Columns.Count AndAlso columns(columns.Length - 1) = "" AndAlso dttable.Columns(columns.Length - 1).DataType IsNot GetType(String) Then
+                            ' A line that ends with ";" (Solid Edge properties) or with an empty field
+                            ' after a search-folder path (Inventor references) gives an empty field
+                            ' after its last value; it is no value for a non-text column (ID,
+                            ' ModificationDate). An empty text field, as ReferenceType, stays.
                             ReDim Preserve columns(columns.Length - 2)
                         End If
                         dttable.Rows.Add(columns)

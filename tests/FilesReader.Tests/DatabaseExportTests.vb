@@ -230,6 +230,10 @@ Public Class DatabaseExportTests
         File.WriteAllLines(Path.Combine(folder, name), {"CAD STAND-IN DOCUMENT"}.Concat(lines))
     End Sub
 
+    ''' <summary>An Inventor stand-in document with its property sets; its references follow.</summary>
+    Private Shared ReadOnly Inv As String() = {"[Document]", "Version=2024", "[Properties:Inventor Summary Information]", "Title=T", "[Properties:Inventor User Defined Properties]",
+                                               "[Properties:Design Tracking Properties]", "Part Number=P-1", "[References]"}
+
     Private Shared Sub AssertLevels(database As String, expected As Dictionary(Of String, Object))
         Dim levels = DatabaseExportTests.Levels(database)
         Assert.Equal(expected, expected.Keys.ToDictionary(Function(k) k, Function(k) levels(k)))
@@ -240,10 +244,8 @@ Public Class DatabaseExportTests
         _w.WithScanOf(
             Sub(f)
                 DatabaseWindow.Doc(f, "Top.SLDASM", "Bolt.SLDPRT") : DatabaseWindow.Doc(f, "Bolt.SLDPRT")
-                Dim inv = {"[Document]", "Version=2024", "[Properties:Inventor Summary Information]", "Title=T", "[Properties:Inventor User Defined Properties]",
-                           "[Properties:Design Tracking Properties]", "Part Number=P-1", "[References]"}
-                Cad(f, "frame.idw", inv.Concat({"frame.iam"}).ToArray()) : Cad(f, "frame.iam", inv.Concat({"sub.iam", "plate.ipt"}).ToArray())
-                Cad(f, "sub.iam", inv.Concat({"plate.ipt"}).ToArray()) : Cad(f, "plate.ipt", inv)
+                Cad(f, "frame.idw", Inv.Concat({"frame.iam"}).ToArray()) : Cad(f, "frame.iam", Inv.Concat({"sub.iam", "plate.ipt"}).ToArray())
+                Cad(f, "sub.iam", Inv.Concat({"plate.ipt"}).ToArray()) : Cad(f, "plate.ipt", Inv)
                 Dim se = {"[Properties:SummaryInformation]", "Title=T", "[Properties:Custom]", "Finish=Painted", "[Properties:ProjectInformation]",
                           "[Properties:MechanicalModeling]", "[References]"}
                 Cad(f, "bracket.par", se) : Cad(f, "frame.asm", se.Concat({Path.Combine(f, "bracket.par")}).ToArray())
@@ -301,6 +303,27 @@ Public Class DatabaseExportTests
                 Assert.Equal(New Dictionary(Of String, Object) From {
                     {"Top.SLDDRW", 0}, {"Top.SLDASM", 1}, {"SubA.sldasm", 2}, {"Bolt.SLDPRT", 999}, {"Plate.SLDPRT", 999}, {"CycA.SLDASM", 3}, {"cycB.sldasm", 3}},
                     Levels(_w.Exported()))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnInventorReferenceFoundInTheSearchFolderIsLoadedWithItsPathAsReferenceTypeAndNoDate()
+        Dim pool = Directory.CreateDirectory(Path.Combine(_w.Root, "pool")).FullName, search = Ctl(Of CheckBox)(_w.Form, "chkINVforUpgradePool")
+        _w.WithScanOf(
+            Sub(f)
+                Cad(f, "asm.idw", Inv.Concat({"asm.iam"}).ToArray()) : Cad(f, "asm.iam", Inv.Concat({"old/bolt.ipt", "nut.ipt"}).ToArray())
+                Cad(f, "nut.ipt", Inv) : Cad(pool, "bolt.ipt", Inv)
+                search.Checked = True
+                Ctl(Of TextBox)(_w.Form, "txtINVPoolfolder").Text = pool
+            End Sub,
+            Sub()
+                search.Checked = False
+                _w.Form.chkSWXImport.Checked = False : _w.Form.chkInvImport.Checked = True
+                Dim db = _w.Exported()
+                Dim references = DatabaseWindow.Query(db, "SELECT FullChildFilename, ReferenceType, ModificationDate FROM FilesReader_References").Rows.Cast(Of DataRow)
+                Assert.Equal(3, references.Count())
+                Assert.Equal({pool & "\bolt.ipt", DBNull.Value}, references.Single(Function(r) CStr(r(0)).EndsWith("bolt.ipt")).ItemArray.Skip(1))
+                AssertLevels(db, New Dictionary(Of String, Object) From {{"asm.idw", 1}, {"asm.iam", 2}, {"nut.ipt", 999}})
             End Sub)
     End Sub
 

@@ -13,6 +13,7 @@ Public Class About
         Else
             splash.ShowDialog(frm)
         End If
+        splash.Dispose()
         splash = Nothing
     End Sub
 

@@ -87,7 +87,7 @@ Public Class Settings
                 For Each node As XmlNode In nodes
                     Dim xmlelement = TryCast(node, XmlElement)
                     If xmlelement IsNot Nothing Then
-                        valList.Add(xmlelement.GetAttribute("key"), xmlelement.GetAttribute("value"))
+                        valList(xmlelement.GetAttribute("key")) = xmlelement.GetAttribute("value")
                     End If
                 Next
             Catch ex As Exception
@@ -101,10 +101,12 @@ Public Class Settings
                     For Each node As XmlNode In nodes
                         Dim xmlelement = TryCast(node, XmlElement)
                         If xmlelement IsNot Nothing Then
-                            valList.Add(xmlelement.GetAttribute("key"), xmlelement.GetAttribute("value"))
+                            valList(xmlelement.GetAttribute("key")) = xmlelement.GetAttribute("value")
                         End If
                     Next
                 Catch ex As Exception
+                    ' A file that can't be read is reported, not taken for one without settings.
+                    Throw
                 End Try
             Else
                 If _configFilePath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), StringComparison.OrdinalIgnoreCase) Then
@@ -143,6 +145,9 @@ Public Class Settings
             Try
                 doc.Load(_configFilePath)
             Catch ex As Exception
+                ' A file that can't be read is left as it is: saving a new document over it would
+                ' lose its other settings.
+                Throw
             End Try
         Else
             setfilePermission = _configFilePath.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), StringComparison.OrdinalIgnoreCase)
@@ -367,7 +372,7 @@ Public Class Settings
             AES.Key = MD5Hash("<ENCRYPTION_PASSPHRASE>")
             AES.Mode = CipherMode.ECB
 
-            Dim DataToEncrypt As Byte() = Encoding.ASCII.GetBytes(stringToEncrypt)
+            Dim DataToEncrypt As Byte() = Encoding.UTF8.GetBytes(stringToEncrypt)
 
             Dim Encryptor As ICryptoTransform = AES.CreateEncryptor()
             Return Convert.ToBase64String((Encryptor.TransformFinalBlock(DataToEncrypt, 0, DataToEncrypt.Length)))
@@ -381,7 +386,7 @@ Public Class Settings
 
                 Dim DataToDecrypt As Byte() = Convert.FromBase64String(encryptedString)
                 Dim Decryptor As ICryptoTransform = AES.CreateDecryptor()
-                Return Encoding.ASCII.GetString((Decryptor.TransformFinalBlock(DataToDecrypt, 0, DataToDecrypt.Length)))
+                Return Encoding.UTF8.GetString((Decryptor.TransformFinalBlock(DataToDecrypt, 0, DataToDecrypt.Length)))
             Catch
                 Return String.Empty
             End Try
@@ -399,14 +404,21 @@ Public Class Settings
                 If Boolean.TryParse(value, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(Byte)
                 Dim v As Byte = 0
                 If Byte.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
+
+            Case GetType(SByte)
+                Dim v As SByte = 0
+                If SByte.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
+                    Return v
+                End If
+                Return v
 
             Case GetType(Integer)
                 Dim v As Integer = 0
@@ -420,21 +432,21 @@ Public Class Settings
                 If UInteger.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(Short)
                 Dim v As Short = 0
                 If Short.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(UShort)
                 Dim v As UShort = 0
                 If UShort.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(Integer)
                 Dim v As Integer = 0
@@ -448,7 +460,7 @@ Public Class Settings
                 If UInteger.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(Long)
                 Dim v As Long = 0
@@ -462,7 +474,7 @@ Public Class Settings
                 If ULong.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(Long)
                 Dim v As Long = 0
@@ -490,21 +502,21 @@ Public Class Settings
                 If [Decimal].TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(DateTime)
                 Dim v As DateTime = DateTime.MinValue
                 If Date.TryParse(value, System.Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(DateTime)
                 Dim v As DateTime = DateTime.MinValue
                 If Date.TryParse(value, System.Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(String)
                 Return value
@@ -529,10 +541,14 @@ Public Class Settings
 
             Case Else
                 If valueType.IsEnum Then
-                    If [Enum].IsDefined(valueType, [Enum].Parse(valueType, value)) = True Then
-                        Return [Enum].Parse(valueType, value)
-                    End If
-                    Return 0
+                    Try
+                        If [Enum].IsDefined(valueType, [Enum].Parse(valueType, value)) = True Then
+                            Return [Enum].Parse(valueType, value)
+                        End If
+                    Catch ex As ArgumentException
+                    End Try
+                    ' As for the other types, a value that is no member gives the type's default.
+                    Return [Enum].ToObject(valueType, 0)
                 Else
                     Throw New System.NotImplementedException(String.Format("Unknown type: {0}", valueType))
                 End If

@@ -75,13 +75,13 @@ Friend NotInheritable Class SolrotiaSplashScreen
         AddHandler _timerAutoCloseThread.Elapsed, Sub() Schliessen()
         _timerAutoCloseThread.Start()
       End If
+    End If
 
-      ' The countdown timer is only started in thread mode.
-      If _secondsToClose > 0 Then
-        _timerCloseEnabledThread = New Timers.Timer(1000)
-        AddHandler _timerCloseEnabledThread.Elapsed, AddressOf CloseCountDown
-        _timerCloseEnabledThread.Start()
-      End If
+    ' The countdown runs in both modes; its ticks come on a pool thread and are invoked.
+    If _secondsToClose > 0 Then
+      _timerCloseEnabledThread = New Timers.Timer(1000)
+      AddHandler _timerCloseEnabledThread.Elapsed, AddressOf CloseCountDown
+      _timerCloseEnabledThread.Start()
     End If
 
     BringToFront()
@@ -161,7 +161,7 @@ Friend NotInheritable Class SolrotiaSplashScreen
   Private Sub CloseCountDown(ByVal sender As System.Object, ByVal e As Timers.ElapsedEventArgs)
     ' With 3 seconds, the ticks show 2, then 1, and the third tick enables the button.
     If _secondsToClose <= 1 Then
-      If _runInThread AndAlso lblVersion.InvokeRequired Then
+      If lblVersion.InvokeRequired Then
         Dim d As New CloseCountDownCallback(AddressOf CloseCountDown)
         Invoke(d, New Object() {sender, e})
         Return
@@ -176,7 +176,7 @@ Friend NotInheritable Class SolrotiaSplashScreen
       End If
 
     Else
-      If _runInThread AndAlso lblVersion.InvokeRequired Then
+      If lblVersion.InvokeRequired Then
         Dim d As New CloseCountDownCallback(AddressOf CloseCountDown)
         Invoke(d, New Object() {sender, e})
         Return

@@ -273,6 +273,15 @@ Public Class Window
                     s = Windows.WindowState.Maximized
             End Select
 
+            ' WPF positions are device-independent units (1/96 inch) and working areas are pixels,
+            ' so the position is checked in pixels and turned back afterwards.
+            Dim dpiScale As Double
+            Using g = Drawing.Graphics.FromHwnd(IntPtr.Zero)
+                dpiScale = g.DpiX / 96
+            End Using
+            ls *= dpiScale
+            ts *= dpiScale
+
             'check if the position is within monitor screen area
             Dim screens As List(Of Screen) = Screen.AllScreens.ToList()
             If screens.Where(Function(scr) ls >= scr.WorkingArea.Left).Count = 0 Then
@@ -287,6 +296,8 @@ Public Class Window
             ElseIf screens.Where(Function(scr) ts <= scr.WorkingArea.Top + scr.WorkingArea.Height - 40).Count = 0 Then
                 ts = screens.Select(Function(scr) scr.WorkingArea.Top).Max
             End If
+            ls /= dpiScale
+            ts /= dpiScale
 
             ' DisableProcessing holds the dispatcher queue until disposal, so nothing is processed
             ' between these steps.

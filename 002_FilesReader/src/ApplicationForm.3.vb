@@ -77,8 +77,7 @@ Partial Public Class ApplicationForm
             Case Analysesearchpattern.Rootpath
         End Select
 
-        ' Start is re-enabled only in the success branch below, so a failed search leaves the
-        ' button disabled.
+        ' Start is disabled while the search runs and enabled again when it ends.
         btoStart.Enabled = False
 
         ' SearchPatterns holds extensions with a leading dot. SearchPatternsAlternative holds
@@ -147,6 +146,7 @@ Partial Public Class ApplicationForm
 
         If Not RecursiveSearch(_folderName, FilesFound, _folderName, SearchPatterns, SearchPatternsAlternative) Then
             Log("ERROR: Critical Problem on analyzing files/structur", False, _ShowInfo)
+            btoStart.Enabled = True
         Else
             Dim endText As String = "FilesReader: Finished " & DateAndTime.Now
 
@@ -222,9 +222,10 @@ Partial Public Class ApplicationForm
     Public Sub GetFiles(ByVal strpath As String, ByVal strFilter As String, ByRef countFiles As Long)
 
         Try
-            ' Files in this directory are counted before its subdirectories are descended into.
+            ' Files in this directory are counted before its subdirectories are descended into;
+            ' the filter is for the files, every subdirectory is searched.
             countFiles += System.IO.Directory.GetFiles(strpath, strFilter, System.IO.SearchOption.TopDirectoryOnly).Count
-            Dim dirList() As String = System.IO.Directory.GetDirectories(strpath, strFilter, System.IO.SearchOption.TopDirectoryOnly)
+            Dim dirList() As String = System.IO.Directory.GetDirectories(strpath, "*", System.IO.SearchOption.TopDirectoryOnly)
             For Each dirName As String In dirList
                 ' an additional check on Hidden and listing for Admin Priviliges
                 ' can be done for each vfs.File using the attribute system

@@ -92,8 +92,8 @@ Partial Public Class ApplicationForm
 									Application.DoEvents
 								End If
 							Catch ex As Exception
-								log("Error:" & SEFPProps.ErrorMessage, False, _ShowInfo)
-								FileHandler.WriteASCIIFileUTF8(_errorFilename, True, Filename & ";" & SEFPProps.ErrorMessage)
+								log("Error:" & ex.Message, False, _ShowInfo)
+								FileHandler.WriteASCIIFileUTF8(_errorFilename, True, Filename & ";" & ex.Message)
 
 								' A property failure returns at once, so references are not read
 								' for this file.
@@ -404,8 +404,8 @@ Partial Public Class ApplicationForm
 
 											Next
 										End If
-									Catch
-
+									Catch ex As Exception
+										AddError(Filename, ex.Message)
 									End Try
 
 								End If
@@ -435,8 +435,8 @@ Partial Public Class ApplicationForm
 
 												dummy = Mid(refE.Key, InStr(refE.Key, "|") + 1)
 												' Here the path is the second field. A value without
-												' ";" throws, and the empty Catch ends the loop for
-												' this file.
+												' ";" throws, and the Catch records the error and ends
+												' the loop for this file.
 												Dim CheckifExists As String = refE.Value.replace(vbTab, "").replace(Chr(34), "").split(";")(1)
 												Dim _CheckifExists As Boolean = System.IO.File.Exists(CheckifExists)
 												FileHandler.WriteASCIIFileUTF8(_referencesWithConfFilename, True, Chr(34) & Filename & Chr(34) & ";" & Chr(34) & refE.Value.ToString.Replace(vbTab, "") & Chr(34) & ";" & Chr(34) & IIf(_CheckifExists, "1", "0") & Chr(34))
@@ -445,7 +445,8 @@ Partial Public Class ApplicationForm
 
 											Next
 										End If
-									Catch
+									Catch ex As Exception
+										AddError(Filename, ex.Message)
 									End Try
 								End If
 
@@ -460,12 +461,12 @@ Partial Public Class ApplicationForm
 											.ErrorMessage = vbNullString
 										End If
 
-										' Each name is matched as "NAME;" without regard to case,
-										' e.g. filter "Title" becomes "Title;".
+										' Each name is matched as a whole entry, ";NAME;", without
+										' regard to case, e.g. filter "Title" becomes "Title;".
 										If Not _SWPropertiesFilter.EndsWith(";") Then _SWPropertiesFilter &= ";"
 
 										For Each stProperty In stProperties
-											If _SWPropertiesFilter.ToUpper.Contains(stProperty.Name.ToString.ToUpper & ";") Or _SWPropertiesFilter = ";" Or _SWPropertiesFilter.Length = 0 Then
+											If (";" & _SWPropertiesFilter.ToUpper).Contains(";" & stProperty.Name.ToString.ToUpper & ";") Or _SWPropertiesFilter = ";" Or _SWPropertiesFilter.Length = 0 Then
 												Dim testresult As String = ""
 												Dim strTempProperty1 As String = stProperty.Name.Replace(Chr(34), Chr(34) & Chr(34))
 												Dim strTempProperty2 As String = stProperty.Configuration.Replace(Chr(34), Chr(34) & Chr(34))
@@ -489,7 +490,8 @@ Partial Public Class ApplicationForm
 												log(vbTab & strTempProperty1 & "@" & strTempProperty2 & "=" & strTempProperty3, False, _ShowInfo)
 											End If
 										Next
-									Catch
+									Catch ex As Exception
+										AddError(Filename, ex.Message)
 									End Try
 								End If
 
@@ -503,9 +505,7 @@ Partial Public Class ApplicationForm
 										End If
 										For Each Conf As DictionaryEntry In AllProperties
 											Dim strConftemp1 As String = Conf.Key.ToString.Replace(Chr(34), Chr(34) & Chr(34))
-											' The configuration value is written without doubling
-											' quotes, unlike the key.
-											Dim strConftemp2 As String = Conf.Value.ToString
+											Dim strConftemp2 As String = Conf.Value.ToString.Replace(Chr(34), Chr(34) & Chr(34))
 
 											Dim sb As New Text.StringBuilder()
 

@@ -109,7 +109,9 @@ Partial Public Class ApplicationForm
                         Dim percentageDone As String = "(" & CStr(Me._docCounter) & " / " & CStr(Me._fileObjects.Count) & ")  " & CStr(System.Math.Round((Me._docCounter / Me._fileObjects.Count) * 100, 0)) & " %"
                         ' Text is drawn straight onto the control, so the next repaint of the bar
                         ' erases it.
-                        ctrlProgress.CreateGraphics.DrawString(percentageDone, New Font("Arial", CSng(8), FontStyle.Regular), Brushes.Black, New PointF(ctrlProgress.Width / 2 - 10, ctrlProgress.Height / 2 - 7))
+                        Using g = ctrlProgress.CreateGraphics, f As New Font("Arial", CSng(8), FontStyle.Regular)
+                            g.DrawString(percentageDone, f, Brushes.Black, New PointF(ctrlProgress.Width / 2 - 10, ctrlProgress.Height / 2 - 7))
+                        End Using
 
                         Log("----------------------------------------------------------------------------", True, Me._ShowInfo)
                         ' Pads both counts to five digits, e.g. "(00003/00120) ".

@@ -594,7 +594,7 @@ Partial Public Class ApplicationForm
         If chkSEParts.Enabled Then
             chkWithPropertiesSolidEdge.Enabled = True
         End If
-        If chkSEParts.Enabled And (chkSEAssemblies.Enabled = False And chkSEDrawings.Enabled = False) Then
+        If chkSEParts.Checked And (chkSEAssemblies.Checked = False And chkSEDrawings.Checked = False) Then
             txtReferenceCSVFileSolidEdge.Enabled = False
             chkWithReferencesSolidEdge.Enabled = False
             btoViewReferencesSolidEdge.Enabled = False

@@ -38,30 +38,31 @@ Public Class DatabaseExportClass
                 Return False
             Else
 
-                Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(csvFilename)
-                With parser
-                    .SetDelimiters(";")
-                    .HasFieldsEnclosedInQuotes = True
-                    ' The first line is the header and is skipped.
-                    Dim row = parser.ReadLine
-                    While Not .EndOfData
-                        rownummer += 1
-                        Dim columns() As String = .ReadFields
-                        If Tablename = "FilesReader_Files" Then
-                            ' For FilesReader_Files the last field is replaced by a running row
-                            ' number that starts at 1 for the first data line; for example, the
-                            ' third data line gets 3.
-                            columns(columns.Length - 1) = rownummer
-                        ElseIf columns.Length <= dttable.Columns.Count AndAlso columns(columns.Length - 1) = "" AndAlso dttable.Columns(columns.Length - 1).DataType IsNot GetType(String) Then
-                            ' A line that ends with ";" (Solid Edge properties) or with an empty field
-                            ' after a search-folder path (Inventor references) gives an empty field
-                            ' after its last value; it is no value for a non-text column (ID,
-                            ' ModificationDate). An empty text field, as ReferenceType, stays.
-                            ReDim Preserve columns(columns.Length - 2)
-                        End If
-                        dttable.Rows.Add(columns)
-                    End While
-                End With
+                Using parser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(csvFilename)
+                    With parser
+                        .SetDelimiters(";")
+                        .HasFieldsEnclosedInQuotes = True
+                        ' The first line is the header and is skipped.
+                        Dim row = parser.ReadLine
+                        While Not .EndOfData
+                            rownummer += 1
+                            Dim columns() As String = .ReadFields
+                            If Tablename = "FilesReader_Files" Then
+                                ' For FilesReader_Files the last field is replaced by a running row
+                                ' number that starts at 1 for the first data line; for example, the
+                                ' third data line gets 3.
+                                columns(columns.Length - 1) = rownummer
+                            ElseIf columns.Length <= dttable.Columns.Count AndAlso columns(columns.Length - 1) = "" AndAlso dttable.Columns(columns.Length - 1).DataType IsNot GetType(String) Then
+                                ' A line that ends with ";" (Solid Edge properties) or with an empty field
+                                ' after a search-folder path (Inventor references) gives an empty field
+                                ' after its last value; it is no value for a non-text column (ID,
+                                ' ModificationDate). An empty text field, as ReferenceType, stays.
+                                ReDim Preserve columns(columns.Length - 2)
+                            End If
+                            dttable.Rows.Add(columns)
+                        End While
+                    End With
+                End Using
 
                 dtResult = dttable
 

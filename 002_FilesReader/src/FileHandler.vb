@@ -12,7 +12,7 @@ Public Class FileHandler
 
     ''' <summary>
     ''' Loops until the file opens for exclusive read/write, which succeeds only while no other
-    ''' handle is open on it.
+    ''' handle is open on it. A missing file gives False after a message.
     ''' </summary>
     Public Shared Function FileAccessable(filename As String) As Boolean
         While True
@@ -22,10 +22,11 @@ Public Class FileHandler
                 fs.Close()
                 Return True
             Catch exReadOnly As System.FieldAccessException
-            Catch exIO As System.IO.FileLoadException
+            Catch exIO As System.IO.IOException When Not (TypeOf exIO Is System.IO.FileNotFoundException OrElse TypeOf exIO Is System.IO.DirectoryNotFoundException)
 
             Catch FileNotFound As System.IO.FileNotFoundException
                 MsgBox("Die Datei " & filename & " ist nicht vorhanden", MsgBoxStyle.Critical, "FileAccessable")
+                Return False
             End Try
             ' Waits 500 ms between attempts, with no limit on the number of attempts.
             Threading.Thread.Sleep(500)
@@ -95,7 +96,9 @@ Public Class FileHandler
     Public Shared Function CreatePath(parStrFullFilename As String) As Boolean
 
         Try
-            My.Computer.FileSystem.CreateDirectory(System.IO.Path.GetDirectoryName(parStrFullFilename))
+            Dim folder As String = System.IO.Path.GetDirectoryName(parStrFullFilename)
+            ' A bare file name has no folder to create.
+            If folder <> "" Then My.Computer.FileSystem.CreateDirectory(folder)
         Catch ex As Exception
 
             ' Exit Function returns False, the default Boolean result.
@@ -139,10 +142,10 @@ Public Class FileHandler
             Return False
         End If
         Try
-            ' Deleting first clears a read-only attribute that would otherwise make the
-            ' overwriting copy fail.
+            ' Clearing a read-only attribute first keeps it from making the overwriting copy fail;
+            ' the destination stays until the copy replaces it.
             If FileExists(destFilename) Then
-                FileDelete(destFilename)
+                FileSetRW(destFilename)
             End If
             System.IO.File.Copy(sourceFilename, destFilename, True)
 
@@ -159,11 +162,12 @@ Public Class FileHandler
     Public Shared Function WriteASCIIFileUTF8(filename As String, append As Boolean, textLine As String) As Boolean
         Try
             ' With a Nothing textLine the file is still created, or emptied when append is False.
-            Dim oSW As New System.IO.StreamWriter(filename, append, System.Text.Encoding.UTF8)
-            If Not textLine Is Nothing Then oSW.WriteLine(textLine)
-            oSW.Close()
+            Using oSW As New System.IO.StreamWriter(filename, append, System.Text.Encoding.UTF8)
+                If Not textLine Is Nothing Then oSW.WriteLine(textLine)
+            End Using
         Catch ex As ArgumentException
             MsgBox("Target-Filename not set. Result-File was not created. Error-Message:" & vbCrLf & textLine, MsgBoxStyle.Critical, "WriteASCIIFileUTF8")
+            Return False
         Catch ex As Exception
             MsgBox("Not possible to write into CSV-File, please close all FilesReader-Output-Files for proper writing!", MsgBoxStyle.Critical)
             ex.Data.Add("WriteASCIIFileUTF8", "Not possible to write into CSV-File, please close all FilesReader-Output-Files for proper writing!")

@@ -339,6 +339,9 @@ Public Class SEFileProperties
     End Function
 
 
+    ''' <summary>Frees the bitmap handle that the thumbnail extractor hands out.</summary>
+    Private Declare Function DeleteObject Lib "gdi32.dll" (hObject As IntPtr) As Boolean
+
     Public Function GetPreview() As Boolean
         Try
             Dim thumbExtractor As New SeThumbnailLib.SeThumbnailExtractor
@@ -347,11 +350,14 @@ Public Class SEFileProperties
             thumbExtractor.GetThumbnail(Filename, thumbhbit)
             Thumbnail = Image.FromHbitmap(New IntPtr(thumbhbit))
             Thumbnail.Save("c:\temp\test.png", Imaging.ImageFormat.Png)
+            Thumbnail.Dispose()
+            DeleteObject(New IntPtr(thumbhbit))
             Thumbnail = Nothing
             If (Not (thumbExtractor) Is Nothing) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(thumbExtractor)
                 thumbExtractor = Nothing
             End If
+            Return True
         Catch ex As Exception
 
             _errorMessage = ex.ToString

@@ -38,7 +38,7 @@ Public Class SqlUtil
             sb.MultipleActiveResultSets = True
             _connectionString = sb.ConnectionString
         Catch ex As Exception
-
+            MsgBox("Error building the connection string" + vbCrLf + vbCrLf + ex.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -70,7 +70,7 @@ Public Class SqlUtil
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         Finally
-            Connection().Close()
+            _connection?.Close()
         End Try
 
         Return table
@@ -103,26 +103,27 @@ Public Class SqlUtil
         Dim ex As Exception = Nothing
         Try
 
-            Dim conn = ConnectMaster()
+            Using conn = ConnectMaster()
 
 
-            Using cmd As SqlCommand = New SqlCommand("SELECT * FROM Sys.databases WHERE name=@name", conn)
+                Using cmd As SqlCommand = New SqlCommand("SELECT * FROM Sys.databases WHERE name=@name", conn)
 
-                cmd.Parameters.AddWithValue("@name", SqlDatabase)
+                    cmd.Parameters.AddWithValue("@name", SqlDatabase)
 
-                Dim scalar = cmd.ExecuteScalar()
+                    Dim scalar = cmd.ExecuteScalar()
 
 
-                ' ExecuteScalar returns Nothing when no database has that name.
-                If Nothing Is scalar Then
-                    ' create the new database if it does not exist already
-                    Dim sql As String = "CREATE DATABASE [" & SqlDatabase.Replace("]", "]]") & "]"
+                    ' ExecuteScalar returns Nothing when no database has that name.
+                    If Nothing Is scalar Then
+                        ' create the new database if it does not exist already
+                        Dim sql As String = "CREATE DATABASE [" & SqlDatabase.Replace("]", "]]") & "]"
 
-                    cmd.Parameters.Clear()
-                    cmd.CommandText = sql
-                    cmd.ExecuteNonQuery()
-                    conn.Close()
-                End If
+                        cmd.Parameters.Clear()
+                        cmd.CommandText = sql
+                        cmd.ExecuteNonQuery()
+                        conn.Close()
+                    End If
+                End Using
             End Using
 
 
@@ -220,7 +221,7 @@ Public Class SqlUtil
                     Catch ex As Exception
                         Throw ex
                     Finally
-                        Connection().Close()
+                        _connection?.Close()
                     End Try
 
                 End Using
@@ -246,7 +247,7 @@ Public Class SqlUtil
 
         ' build the 'WHERE' clause
         For Each p In keys
-            If p.index > 1 Then
+            If p IsNot keys.First Then
                 whereCMD += " AND "
             End If
             ' The key is written as the caller spelled it, not as the column is spelled.
@@ -315,7 +316,7 @@ Public Class SqlUtil
         Catch ex As Exception
             MsgBox("Error executing SQL command (" + command + ")" + vbCrLf + vbCrLf + ex.Message, MsgBoxStyle.Critical)
         Finally
-            Connection().Close()
+            _connection?.Close()
         End Try
 
         Return rows
@@ -356,7 +357,7 @@ Public Class SqlUtil
             Catch ex As Exception
                 Throw ex
             Finally
-                Connection().Close()
+                _connection?.Close()
             End Try
 
         End If
@@ -366,7 +367,8 @@ Public Class SqlUtil
     End Function
     ''' <summary>
     ''' The single connection is created lazily and tested with one open and close. On failure this
-    ''' returns Nothing after a message, and the field stays Nothing, so the next call tries again.
+    ''' returns Nothing after a message, and the field stays Nothing, so the next call tries again
+    ''' (the Finally blocks close only a connection that was made).
     ''' </summary>
     Public Function Connection() As SqlConnection
         If _connection Is Nothing Then
@@ -403,7 +405,8 @@ Public Class SqlUtil
             Me.Size = size
             Me.ReadOnly = [readonly]
             Me.AllowDbNull = allowDbNull
-            Me.DataTypeName = dataTypeName
+            ' SqlDbType names the server's numeric and sql_variant types Decimal and Variant.
+            Me.DataTypeName = If(dataTypeName = "numeric", "decimal", If(dataTypeName = "sql_variant", "variant", dataTypeName))
 
             Me.TypeName = type.Name
 

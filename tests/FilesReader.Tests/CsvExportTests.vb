@@ -211,6 +211,12 @@ Public Class CsvExportTests
     End Sub
 
     <Fact>
+    Public Sub GetAllFilesCountsTheMatchingFilesOfEverySubfolder()
+        Doc("top.ipt") : Doc("parts/bolt.ipt") : Doc("parts/deep/nut.ipt") : Doc("parts/frame.iam")
+        Assert.Equal(3, _form.GetAllFiles(_scan, "*.ipt"))
+    End Sub
+
+    <Fact>
     Public Sub AllDocumentFilesFlagsDuplicateNamesAndFailedNameChecks()
         Doc("a/part.txt")
         Doc("b/part.txt")

@@ -96,6 +96,23 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub CheckReportsAToolWithOnlySomeOfItsTablesAsMissing()
+        Dim name = NewName()
+        Create(name, Tool.None)
+        Scalar(name, "CREATE TABLE JobList_Settings (ID int)", "")
+        Assert.Equal(Database.Result.TablesNotExists, Check(name, Tool.JobList, Database.Message.QuietDoNotCreate))
+        Assert.False(HasTable(name, "JobList_Jobs"))
+        Assert.True(Drop(name))
+    End Sub
+
+    <Fact>
+    Public Sub CreateReportsAnErrorWhileConnectingAsAFailure()
+        ' Mono's client can't open a named pipe: connecting throws PlatformNotSupportedException.
+        Assert.Equal(Database.Result.ConnectionFailed, Database.Create("np:\\.\pipe\sql\query", NewName(), False, User, Password, Tool.Swood, _ex))
+        Assert.IsType(Of PlatformNotSupportedException)(_ex)
+    End Sub
+
+    <Fact>
     Public Sub GetListNamesTheDatabasesButNotTheSystemOnes()
         Dim a = NewName(), b = NewName()
         Create(a, Tool.Swood) : Create(b, Tool.Swood)

@@ -40,15 +40,15 @@ Public Class SettingsTests
     Public Sub ClassPropertiesComeBackWithTheirAttributesHonoured()
         Dim s As New Settings(NewConfig())
         s.WriteClassProperties(New Options With {.Count = 3, .Factor = 0.25, .Started = #2024-06-15 13:45:10#, .Speed = Mode.Fast,
-                                                 .Password = "secret", .Server = "db1", .Scratch = "x", .Seen = "y"})
+                                                 .Password = "Grüße", .Server = "db1", .Scratch = "x", .Seen = "y"})
         Dim file = s.GetValueList()
         Assert.Equal({"Count", "Factor", "Started", "Speed", "Password", "Server-Name"}, file.Keys)
-        Assert.NotEqual("secret", file("Password"))
+        Assert.NotEqual("Grüße", file("Password"))
         Assert.Equal("2", file("Speed"))
         s.SetValue("Seen", "from file")
         Dim back As New Options With {.Scratch = "kept"}
         s.ReadClassProperties(back)
-        Assert.Equal({"3", "0.25", "06/15/2024 13:45:10", "Fast", "secret", "db1", "kept", "from file"},
+        Assert.Equal({"3", "0.25", "06/15/2024 13:45:10", "Fast", "Grüße", "db1", "kept", "from file"},
                      {back.Count.ToString(), back.Factor.ToString(CultureInfo.InvariantCulture), back.Started.ToString(CultureInfo.InvariantCulture),
                       back.Speed.ToString(), back.Password, back.Server, back.Scratch, back.Seen})
     End Sub
@@ -84,23 +84,33 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Public Sub UnreadableTextsGiveZeroAndUnknownTypesAreRefused()
+    Public Sub UnreadableTextsGiveTheTypesDefaultAndUnknownTypesAreRefused()
         Assert.Equal(0, ConvertFromString("many", GetType(Integer)))
-        Assert.Equal(0, ConvertFromString("maybe", GetType(Boolean)))
-        Assert.Equal(0, ConvertFromString("7", GetType(Mode)))
+        Assert.Equal(False, ConvertFromString("maybe", GetType(Boolean)))
+        Assert.Equal(Mode.Off, ConvertFromString("7", GetType(Mode)))
         Assert.Throws(Of NotImplementedException)(Function() ConvertFromString("1", GetType(Uri)))
         Assert.Throws(Of NotImplementedException)(Function() ConvertToString(New Uri("http://a"), GetType(Uri)))
     End Sub
 
     <Fact>
-    Public Sub ReadingAValueThatDoesNotFitItsPropertyNamesThePropertyAndSetsTheOthers()
+    Public Sub ReadingAValueThatDoesNotFitItsPropertyGivesItsDefaultAndSetsTheOthers()
         Dim s As New Settings(NewConfig())
         s.SetValue("Count", "5")
         s.SetValue("Started", "not a date")
-        Dim back As New Options()
-        Dim ex = Assert.Throws(Of Exception)(Sub() s.ReadClassProperties(back))
-        Assert.Contains("'Started'", ex.Message)
-        Assert.Equal(5, back.Count)
+        s.SetValue("Speed", "Warp")
+        Dim back As New Options With {.Started = Now, .Speed = Mode.Fast}
+        s.ReadClassProperties(back)
+        Assert.Equal({"5", Date.MinValue.ToString(), "Off"}, {back.Count.ToString(), back.Started.ToString(), back.Speed.ToString()})
+    End Sub
+
+    <Fact>
+    Public Sub AConfigFileThatCannotBeReadIsReportedAndLeftAsItIs()
+        Dim s As New Settings(NewConfig())
+        Directory.CreateDirectory(Path.GetDirectoryName(s.ConfigFilePath))
+        Dim broken = "<configuration><appSettings><add key=""Server"" value=""db1"" />"
+        File.WriteAllText(s.ConfigFilePath, broken)
+        Assert.ThrowsAny(Of Xml.XmlException)(Sub() s.SetValue("Count", 1))
+        Assert.Equal(broken, File.ReadAllText(s.ConfigFilePath))
     End Sub
 
 End Class

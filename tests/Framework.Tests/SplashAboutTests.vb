@@ -31,6 +31,28 @@ Public Class SplashAboutTests
     End Sub
 
     <Fact>
+    Public Sub AModalSplashsCloseButtonIsEnabledWhenItsCountdownEnds()
+        Dim enabled As New List(Of Boolean)
+        WhenOpen("SolrotiaSplashScreen", Sub(f)
+                                             Dim close = CType(Ctl(f, "cmdClose"), Button)
+                                             enabled.Add(close.Enabled)
+                                             Dim later As New Timer With {.Interval = 3500}
+                                             AddHandler later.Tick, Sub()
+                                                                        later.Stop()
+                                                                        enabled.Add(close.Enabled)
+                                                                        f.Close()
+                                                                    End Sub
+                                             later.Start()
+                                         End Sub)
+        ' No public call asks for a countdown: seconds to show 0, seconds to close 2, not in a thread.
+        Dim splashType = GetType(SplashScreen).Assembly.GetType("SOLROTIA.FrameWork.Common.SolrotiaSplashScreen")
+        Using splash = CType(Activator.CreateInstance(splashType, "Tool", "Reads files", "1.2", "(c)", 0, 2, False, Nothing, Nothing, False, Nothing), Form)
+            splash.ShowDialog()
+        End Using
+        Assert.Equal({False, True}, enabled)
+    End Sub
+
+    <Fact>
     Public Sub RegisterSplashAppearsForAnUnlicensedKeyAndWaitsForClose()
         Dim seen As String = Nothing
         WhenOpen("SolrotiaSplashScreen", Sub(f)

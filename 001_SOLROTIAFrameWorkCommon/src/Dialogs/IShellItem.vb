@@ -46,19 +46,12 @@ Friend Interface IShellItem
         <Out()> ByRef piOrder As Int32)
 
     ''' <summary> Specifies the display name to retrieve with IShellItem::GetDisplayName. </summary>
-    Enum SIGDN As Long
+    Enum SIGDN As Integer
         ''' <summary>
-        ''' Zero is the only member without the top bit set, so it has the same Long value whether
-        ''' it is written as an Integer or a Long literal.
+        ''' SIGDN is a 32-bit value, so the enum is an Integer. The hex literals have no type suffix and
+        ''' Visual Basic reads each one as a 32-bit Integer, so &amp;H80018001 keeps its bits as written.
         ''' </summary>
         SIGDN_NORMALDISPLAY = &H0
-        ''' <summary>
-        ''' These hex literals have no type suffix, so Visual Basic reads each one as a 32-bit
-        ''' Integer. With the top bit set, &amp;H80018001 is negative and sign-extends when stored
-        ''' in this Long enum, leaving the low 32 bits as written. Writing a new member with the
-        ''' &amp;L suffix would instead give a positive Long with different upper bits, so keep the
-        ''' form used here.
-        ''' </summary>
         SIGDN_PARENTRELATIVEPARSING = &H80018001
         SIGDN_DESKTOPABSOLUTEPARSING = &H80028000
         SIGDN_PARENTRELATIVEEDITING = &H80031001

@@ -176,6 +176,7 @@ case_else:
 
             Catch ex As Exception
                 returnError = ex
+                Return Result.ConnectionFailed
 
             Finally
                 If util.Connection IsNot Nothing AndAlso util.Connection.State = ConnectionState.Open Then
@@ -265,6 +266,7 @@ case_else:
 
             Catch ex As Exception
                 returnError = ex
+                Return Nothing
             Finally
                 If util.Connection IsNot Nothing AndAlso util.Connection.State = ConnectionState.Open Then
                     Try

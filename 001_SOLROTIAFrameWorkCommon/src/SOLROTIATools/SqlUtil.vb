@@ -279,8 +279,8 @@ Namespace SOLROTIATools
 
         ''' <summary>
         ''' For each tool: read the stored version, creating SOLROTIA_Settings if needed, let
-        ''' TableCheck upgrade from it, then store the result. The first read or check error stops
-        ''' the loop, and tools already handled keep their new versions.
+        ''' TableCheck upgrade from it, then store the result. The first read, check or store error
+        ''' stops the loop, and tools already handled keep their new versions.
         ''' </summary>
         Public Function CreateOrUpdateTables(ByVal tools As List(Of ITablesCheck), ByRef returnError As Exception) As Boolean
 
@@ -311,6 +311,7 @@ Namespace SOLROTIATools
                         SetVersion(tablesCheck, newVersion, connectReturn)
                         If connectReturn IsNot Nothing Then
                             returnError = connectReturn
+                            Return False
                         End If
                     End If
                 Next
@@ -571,7 +572,7 @@ Namespace SOLROTIATools
             End If
             Dim returnErrorSub As Exception = Nothing
             ' The names are joined exactly as given, so each one must already be a quoted SQL
-            ' literal: 'TabA' and 'TabB' give IN('TabA','TabB'). The result is True as soon as any
+            ' literal: 'TabA' and 'TabB' give IN('TabA','TabB'). The result is True only when every
             ' one of them exists. An empty list produces IN(), which fails, is logged and returns
             ' False with returnError set.
             Dim cmd = String.Format("SELECT COUNT(*) FROM sys.objects WHERE type In('U','V') AND name IN({0})", Join(tables.ToArray, ","))
@@ -581,7 +582,7 @@ Namespace SOLROTIATools
                 returnError = returnErrorSub
                 Return False
             End If
-            Return anzahl > 0
+            Return anzahl >= tables.Count
         End Function
 
         ''' <summary>
@@ -688,16 +689,17 @@ Namespace SOLROTIATools
                         ' is the column name and column 2 its size. -1 means empty arguments, an
                         ' unknown field or an error.
                         objCMD.CommandText = "SELECT * FROM [" & table.Replace("]", "]]") & "] WHERE 1=0"
-                        Dim reader As SqlDataReader = objCMD.ExecuteReader()
-                        If reader IsNot Nothing Then
-                            'zuerst Schema lesen
-                            Dim schemaTable As DataTable = reader.GetSchemaTable()
-                            For Each row As DataRow In schemaTable.Rows
-                                If row(0).ToString.Equals(field, System.StringComparison.InvariantCultureIgnoreCase) Then
-                                    Return CInt(row(2))
-                                End If
-                            Next
-                        End If
+                        Using reader As SqlDataReader = objCMD.ExecuteReader()
+                            If reader IsNot Nothing Then
+                                'zuerst Schema lesen
+                                Dim schemaTable As DataTable = reader.GetSchemaTable()
+                                For Each row As DataRow In schemaTable.Rows
+                                    If row(0).ToString.Equals(field, System.StringComparison.InvariantCultureIgnoreCase) Then
+                                        Return CInt(row(2))
+                                    End If
+                                Next
+                            End If
+                        End Using
                     End Using
                 Catch ex As Exception
                     InternalLog("SqlUtil.GetFieldLength", ex, "SELECT * FROM [" & table.Replace("]", "]]") & "] WHERE 1=0")

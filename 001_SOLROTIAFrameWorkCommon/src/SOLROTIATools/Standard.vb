@@ -82,7 +82,8 @@ Namespace SOLROTIATools
 
             ''' <summary>
             ''' Adds full control for Authenticated Users to the existing rules, so any signed-in
-            ''' user can write here. Without inheritance flags the rule covers the folder itself.
+            ''' user can write here. The rule is inherited by the folder's files and subfolders, so
+            ''' database files one user creates there can be written by the others.
             ''' </summary>
             Private Shared Sub SetDirectoryAccess(directory As String)
                 'Get a DirectoryInfo object for the directory name.
@@ -95,7 +96,7 @@ Namespace SOLROTIATools
                 Dim sid As New SecurityIdentifier(WellKnownSidType.AuthenticatedUserSid, Nothing)
 
                 With dirSecurity
-                    .AddAccessRule(New FileSystemAccessRule(sid, FileSystemRights.FullControl, AccessControlType.Allow))
+                    .AddAccessRule(New FileSystemAccessRule(sid, FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow))
                 End With
                 'Set the access control to the added rules.
                 dirInfo.SetAccessControl(dirSecurity)

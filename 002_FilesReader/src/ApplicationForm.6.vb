@@ -590,7 +590,7 @@ Partial Public Class ApplicationForm
             MsgBox(exc.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
-    Private Sub chkSEParts_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSEParts.CheckedChanged
+    Private Sub chkSEParts_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSEParts.CheckedChanged, chkSEAssemblies.CheckedChanged, chkSEDrawings.CheckedChanged
         If chkSEParts.Enabled Then
             chkWithPropertiesSolidEdge.Enabled = True
         End If

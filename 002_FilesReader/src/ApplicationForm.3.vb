@@ -146,7 +146,6 @@ Partial Public Class ApplicationForm
 
         If Not RecursiveSearch(_folderName, FilesFound, _folderName, SearchPatterns, SearchPatternsAlternative) Then
             Log("ERROR: Critical Problem on analyzing files/structur", False, _ShowInfo)
-            btoStart.Enabled = True
         Else
             Dim endText As String = "FilesReader: Finished " & DateAndTime.Now
 
@@ -155,9 +154,8 @@ Partial Public Class ApplicationForm
             Log(endText, False, _ShowInfo)
 
             Me.Text = endText
-
-            btoStart.Enabled = True
         End If
+        btoStart.Enabled = True
 
     End Sub
 

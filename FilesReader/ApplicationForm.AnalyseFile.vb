@@ -23,7 +23,7 @@ Partial Public Class ApplicationForm
 		Dim stDocSettings As New List(Of SWDocumentManager.stDocSettings)
 		Dim testproptemp As String
 
-		Dim SEProperty As New List(Of InvApprenticeServer.stProperty)
+		Dim InvProperties As New List(Of InvApprenticeServer.stProperty)
 
 		Dim AllpropertiesSEFP As New List(Of SEFileProperties.stProperty)
 
@@ -143,13 +143,13 @@ Partial Public Class ApplicationForm
 
 				Case ".IPT", ".IAM", ".IDW"
 					If chkInventor.Checked Then
-						Dim SERM5R3 As InvApprenticeServer = New InvApprenticeServer()
-						With SERM5R3
+						Dim InvApprentice As InvApprenticeServer = New InvApprenticeServer()
+						With InvApprentice
 
 							.ErrorMessage = ""
 							Dim tempfolder As String = Nothing
 							tempfolder = Path.GetTempPath
-							Dim SEFilename As String = tempfolder & Replace(filebasename, "_", "temp.")
+							Dim InvFilename As String = tempfolder & Replace(filebasename, "_", "temp.")
 							.Filename = Filename
 
 							Dim test As Boolean
@@ -214,8 +214,8 @@ Partial Public Class ApplicationForm
 								End If
 
 								If chkWithDocPropertiesInventor.Checked Then
-									SEProperty = .GetAllProperties()
-									For Each stProperty In SEProperty
+									InvProperties = .GetAllProperties()
+									For Each stProperty In InvProperties
 										' A filter of 0 or 1 characters writes every property.
 										' Otherwise the same substring test as the Solid Edge filter
 										' applies.
@@ -236,7 +236,7 @@ Partial Public Class ApplicationForm
 								Application.DoEvents
 								Application.DoEvents
 								Application.DoEvents
-								FileHandler.FileDelete(SEFilename)
+								FileHandler.FileDelete(InvFilename)
 							Else
 								log("Error:" & .ErrorMessage, False, _ShowInfo)
 								FileHandler.WriteASCIIFileUTF8(_errorFilename, True, Filename & ";" & .ErrorMessage)
@@ -245,7 +245,7 @@ Partial Public Class ApplicationForm
 
 							End If
 						End With
-						SERM5R3 = Nothing
+						InvApprentice = Nothing
 						Return True
 					End If
 					' Reached only when Inventor scanning is off. Execution falls through to the

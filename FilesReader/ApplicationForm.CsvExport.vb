@@ -178,11 +178,11 @@ Partial Public Class ApplicationForm
             'ausserdem ist das Array von SearchOption.AllDirectories sortiert, warum auch immer...
             'Damit ergibt sich das Problem, dass Dateien in einem Unterverzeichnis und in dem selben Hauptverzeichnis
             'einen Datensatz nicht ohen Unterbrechung liefert
-            For Each file_Loopvariable As String In filesRaw
+            For Each fullFilename As String In filesRaw
                 ' New Object(1) {} creates two slots: (0) the bare filename and (1) the full path.
                 files(i) = New ArrayList(New Object(1) {})
-                files(i)(0) = System.IO.Path.GetFileName(file_Loopvariable)
-                files(i)(1) = file_Loopvariable
+                files(i)(0) = System.IO.Path.GetFileName(fullFilename)
+                files(i)(1) = fullFilename
                 i += 1
             Next
             ' The order comes from ArrComparer alone. It replaces the order that

@@ -14,8 +14,8 @@ Partial Public Class ApplicationForm
     ''' Appends one "filename;text" line to the shared error file. It is Shared, so callers need no
     ''' form instance.
     ''' </summary>
-    Public Shared Sub AddError(ByVal solidworksFilename as System.String, ByVal ErrorText as System.String)
-        FileHandler.WriteASCIIFileUTF8(ApplicationForm._errorFilename, True, solidworksFilename & ";" & ErrorText)
+    Public Shared Sub AddError(ByVal filename as System.String, ByVal ErrorText as System.String)
+        FileHandler.WriteASCIIFileUTF8(ApplicationForm._errorFilename, True, filename & ";" & ErrorText)
     End Sub
 
     Public Function IsSolidworksFile(ByVal solidworksFilename As String) As String
@@ -48,7 +48,7 @@ Partial Public Class ApplicationForm
             _fileObjects = (From fsi In directory.GetFileSystemInfos("*.*", SearchOption.AllDirectories) Select fsi).ToList
             ' Groups every file in the tree by bare name and keeps names that occur two or more
             ' times. The name match is case-sensitive, so "A.prt" and "a.PRT" are not paired.
-            Dim myList = (From fsi In directory.GetFiles("*.*", SearchOption.AllDirectories) Order By fsi.Name Group fsi By Name = fsi.Name Into newGroup = Group Where newGroup.Count >= 2).ToList()
+            Dim duplicateNames = (From fsi In directory.GetFiles("*.*", SearchOption.AllDirectories) Order By fsi.Name Group fsi By Name = fsi.Name Into newGroup = Group Where newGroup.Count >= 2).ToList()
 
             'Get Count of files
             rowCounter = _fileObjects.Count
@@ -89,7 +89,7 @@ Partial Public Class ApplicationForm
                                     allFilesLine.Append("""" & filesearchResult.GetHashCode & """" & ";")
                                     ' Writes "1" when the file's name is in the duplicate list
                                     ' built above, "0" otherwise.
-                                    allFilesLine.Append("""" & IIf(myList.Exists(Function(e) e.Name = filesearchResult.Name), "1", "0") & """" & ";")
+                                    allFilesLine.Append("""" & IIf(duplicateNames.Exists(Function(e) e.Name = filesearchResult.Name), "1", "0") & """" & ";")
                                     allFilesLine.Append("""" & EXPERIENCE.FilenameCheck(filesearchResult.Name, errors) & """" & ";")
                                     allFilesLine.Append("""" & errors & """" & ";")
                                     allFilesLine.Append(setFolder)
@@ -237,7 +237,7 @@ Partial Public Class ApplicationForm
         ' files, so the tables hold only what the latest pass loaded.
         For index As Integer = 0 To sqlFiles.Count - 1
 
-            Dim sql As New DatabaseExportClass(_ShowInfo)
+            Dim export As New DatabaseExportClass(_ShowInfo)
 
             ' Each table is created only when missing, so running the export again keeps the
             ' existing table layout.
@@ -329,7 +329,7 @@ Partial Public Class ApplicationForm
 
             ' Hands over this pass's properties, references and versions files together with the
             ' shared all-documents, circular-reference and error files.
-            sql.DatabaseExport(Me, dbUtil, Me._allDocumentFiles, sqlFiles(index), sqlRef(index), sqlVersion(index), sqlRevision(index), sqlConf(index), Me.chkLogCircularReferences.Checked, Me._logCircularReferences, _errorFilename)
+            export.DatabaseExport(Me, dbUtil, Me._allDocumentFiles, sqlFiles(index), sqlRef(index), sqlVersion(index), sqlRevision(index), sqlConf(index), Me.chkLogCircularReferences.Checked, Me._logCircularReferences, _errorFilename)
 
         Next
 

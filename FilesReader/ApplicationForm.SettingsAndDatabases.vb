@@ -327,7 +327,7 @@ Partial Public Class ApplicationForm
     ''' The summary is built from the Database tab's connection fields, not the JobBox ones. It is
     ''' refreshed each time the JobBox tab is selected.
     ''' </summary>
-    Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CtrlTab.SelectedIndexChanged
+    Private Sub CtrlTab_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CtrlTab.SelectedIndexChanged
         If CtrlTab.SelectedTab Is tpJobBoxExport Then
             'connection
             Dim info = "Server      : " & txtSqlServer.Text

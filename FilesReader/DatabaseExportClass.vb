@@ -210,7 +210,7 @@ Public Class DatabaseExportClass
     ''' References are kept only when both files are in FilesReader_Files and neither is a .slddrw.
     ''' The extensions that get level 0 here also include .idw, .dft and .dwg.
     ''' </summary>
-    Private Sub Sort_2(ByVal frm As ApplicationForm, ByVal db As SqlUtil, ByVal logFile As String)
+    Private Sub SortFiles(ByVal frm As ApplicationForm, ByVal db As SqlUtil, ByVal logFile As String)
 
         Dim Command As String = String.Empty
 

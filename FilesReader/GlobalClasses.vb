@@ -239,7 +239,7 @@ Public Class SEFileProperties
             ' A missing property set throws to the outer Catch. That discards everything collected
             ' so far and returns an empty list with ErrorMessage set.
             Me._objProperties = CType(_objPropertySets.Item("SummaryInformation"), SolidEdgeFileProperties.Properties)
-            Dim desconfname As String
+            Dim checkResult As String
             Dim oneprop As stProperty
 
             ' These Solid Edge collections are indexed from 0, so the loop runs to Count - 1. An
@@ -249,7 +249,7 @@ Public Class SEFileProperties
                 oneprop = New stProperty
                 ' Cleared for each property so the text copied after ConfigurationCheck belongs to
                 ' this property.
-                desconfname = ""
+                checkResult = ""
                 oneprop.Name = Me._objProperties.Item(i).name
                 ' A property whose value cannot be read or converted is skipped on its own and the
                 ' rest are kept. The name is read before this Try, so a failure there ends the
@@ -257,8 +257,8 @@ Public Class SEFileProperties
                 Try
                     oneprop.Value = CStr(Me._objProperties.Item(i).Value)
                     oneprop.Configuration = "Solid Edge SummaryInformation"
-                    oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, desconfname)
-                    oneprop.EXPERIENCEResultString = desconfname
+                    oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, checkResult)
+                    oneprop.EXPERIENCEResultString = checkResult
                     ResultList.Add(oneprop)
                 Catch
 
@@ -267,18 +267,18 @@ Public Class SEFileProperties
 
 
             Me._objProperties = CType(_objPropertySets.Item("Custom"), SolidEdgeFileProperties.Properties)
-            Dim SUMCcount As Integer = Me._objProperties.Count - 1
-            For i As Integer = 0 To SUMCcount
+            Dim customCount As Integer = Me._objProperties.Count - 1
+            For i As Integer = 0 To customCount
                 ' Custom properties named "Organizer" are never listed.
                 If Me._objProperties.Item(i).name <> "Organizer" Then
                     oneprop = New stProperty
-                    desconfname = ""
+                    checkResult = ""
                     Try
                         oneprop.Name = Me._objProperties.Item(i).name
                         oneprop.Value = CStr(Me._objProperties.Item(i).Value)
                         oneprop.Configuration = "Solid Edge Custom Properties"
-                        oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, desconfname)
-                        oneprop.EXPERIENCEResultString = desconfname
+                        oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, checkResult)
+                        oneprop.EXPERIENCEResultString = checkResult
                         ResultList.Add(oneprop)
                     Catch
                     End Try
@@ -290,14 +290,14 @@ Public Class SEFileProperties
             Me._objProperties = CType(_objPropertySets.Item("ProjectInformation"), SolidEdgeFileProperties.Properties)
             Dim projectCount As Integer = Me._objProperties.Count - 1
             For i As Integer = 0 To projectCount
-                desconfname = ""
+                checkResult = ""
                 oneprop = New stProperty
                 oneprop.Name = Me._objProperties.Item(i).name
                 Try
                     oneprop.Value = CStr(Me._objProperties.Item(i).Value)
                     oneprop.Configuration = "ProjectInformation"
-                    oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, desconfname)
-                    oneprop.EXPERIENCEResultString = desconfname
+                    oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, checkResult)
+                    oneprop.EXPERIENCEResultString = checkResult
                     ResultList.Add(oneprop)
                 Catch
 
@@ -311,14 +311,14 @@ Public Class SEFileProperties
                 Me._objProperties = CType(_objPropertySets.Item("MechanicalModeling"), SolidEdgeFileProperties.Properties)
                 Dim mechancount As Integer = Me._objProperties.Count - 1
                 For i As Integer = 0 To mechancount
-                    desconfname = ""
+                    checkResult = ""
                     oneprop = New stProperty
                     oneprop.Name = Me._objProperties.Item(i).name
                     Try
                         oneprop.Value = CStr(Me._objProperties.Item(i).Value)
                         oneprop.Configuration = "MechanicalModeling"
-                        oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, desconfname)
-                        oneprop.EXPERIENCEResultString = desconfname
+                        oneprop.EXPERIENCECompatible = EXPERIENCE.ConfigurationCheck(Me._objProperties.Item(i).name, checkResult)
+                        oneprop.EXPERIENCEResultString = checkResult
                         ResultList.Add(oneprop)
                     Catch
 
@@ -595,14 +595,14 @@ Public Class InvApprenticeServer
             Next i
 
 
-            Dim SUMCUset As InventorApprentice.PropertySet = Me._InvApprenticeDocument.PropertySets.Item("Inventor User Defined Properties")
-            Dim SUMCcount As Integer = SUMCUset.Count
-            For i As Integer = 1 To SUMCcount
+            Dim userDefinedSet As InventorApprentice.PropertySet = Me._InvApprenticeDocument.PropertySets.Item("Inventor User Defined Properties")
+            Dim userDefinedCount As Integer = userDefinedSet.Count
+            For i As Integer = 1 To userDefinedCount
                 Dim oneprop As stProperty
                 oneprop = New stProperty
                 Try
-                    oneprop.Name = SUMCUset.Item(i).Name
-                    oneprop.Value = CStr(SUMCUset.Item(i).Value)
+                    oneprop.Name = userDefinedSet.Item(i).Name
+                    oneprop.Value = CStr(userDefinedSet.Item(i).Value)
                     oneprop.Configuration = "Inventor User Defined Properties"
                     ResultList.Add(oneprop)
                 Catch

@@ -18,16 +18,12 @@ Partial Public Class ApplicationForm
 		Dim arrFilesToUpgrade As Hashtable = Nothing
 		Dim Drawingstable As Hashtable = Nothing
 		Dim AllProperties As Hashtable = Nothing
-		Dim par As New List(Of String)
 		Dim stProperties As New List(Of SWDocumentManager.stProperty)
-		Dim stDocSettings As New List(Of SWDocumentManager.stDocSettings)
-		Dim testproptemp As String
 
 		Dim InvProperties As New List(Of InvApprenticeServer.stProperty)
 
 		Dim AllpropertiesSEFP As New List(Of SEFileProperties.stProperty)
 
-		Dim dummy As String
 		Dim tempfilename As String = Nothing
 
 		Try
@@ -53,9 +49,7 @@ Partial Public Class ApplicationForm
 				Case ".PAR", ".PSM", ".ASM", ".DFT"
 
 					If chkSolidEdge.Checked Then
-						Dim tempfolder As String = Nothing
-
-						tempfolder = Path.GetTempPath
+						Dim tempfolder As String = Path.GetTempPath
 						' Without dashes a GUID has 32 hex characters. Substring(6) keeps the last
 						' 26 as a unique prefix.
 						Dim SEguid As String = System.Guid.NewGuid.ToString.Replace("-", "").Substring(6)
@@ -125,7 +119,6 @@ Partial Public Class ApplicationForm
 								Application.DoEvents
 								If FoundReferences.Count > 0 Then
 									For Each refE As DictionaryEntry In FoundReferences
-										dummy = Mid(refE.Key, InStr(refE.Key, "|") + 1)
 										Log(vbTab & "-->" & refE.Value, False, _ShowInfo)
 
 										FileHandler.WriteASCIIFileUTF8(_referencesFilenameSolidedge, True, Chr(34) & Filename & Chr(34) & ";" & Chr(34) & refE.Value.ToString.Replace(vbTab, "") & Chr(34))
@@ -147,20 +140,17 @@ Partial Public Class ApplicationForm
 						With InvApprentice
 
 							.ErrorMessage = ""
-							Dim tempfolder As String = Nothing
-							tempfolder = Path.GetTempPath
+							Dim tempfolder As String = Path.GetTempPath
 							Dim InvFilename As String = tempfolder & Replace(filebasename, "_", "temp.")
 							.Filename = Filename
 
-							Dim test As Boolean
-							test = .Load()
-							If test Then
+							If .Load() Then
 								If .ErrorMessage.Length <> 0 Then
 									AddError(Filename, .ErrorMessage)
 									.ErrorMessage = vbNullString
 								End If
 								' The iFactory check runs only for .IPT and .IAM, never for .IDW.
-								If chkIsIFactory.Checked And (filext.ToUpper = "" & ".IPT" & "" Or filext.ToUpper = "" & ".IAM" & "")
+								If chkIsIFactory.Checked And (filext.ToUpper = ".IPT" Or filext.ToUpper = ".IAM")
 
 									Dim isIFac As Boolean = .IsIFactory()
 									Log("IsIFactory=" & isIFac, False, _ShowInfo)
@@ -203,7 +193,6 @@ Partial Public Class ApplicationForm
 									If FoundReferences.Count > 0 Then
 
 										For Each refE As DictionaryEntry In FoundReferences
-											dummy = Mid(refE.Key, InStr(refE.Key, "|") + 1)
 											Log(vbTab & "-->" & refE.Value, False, _ShowInfo)
 											' Tabs in the reference value become `";"`, so each
 											' tab-separated part gets its own quoted column. The
@@ -267,9 +256,7 @@ Partial Public Class ApplicationForm
 
 							.ErrorMessage = ""
 							If filebasename = "_SLDPRT" Or filebasename = "_SLDASM" Or filebasename = "_SLDDRW" Then
-								Dim tempfolder As String = Nothing
-
-								tempfolder = Path.GetTempPath
+								Dim tempfolder As String = Path.GetTempPath
 
 								' tempfilename is set only for the bare "_SLD*" names. The delete
 								' after the With block uses the same condition.
@@ -338,8 +325,7 @@ Partial Public Class ApplicationForm
 
 										Try
 											Dim Cutlistitems As String = String.Empty
-											Dim TempCutlistitems As New Hashtable
-											TempCutlistitems = .GetAllCutlistItems()
+											Dim TempCutlistitems As Hashtable = .GetAllCutlistItems()
 
 											If TempCutlistitems.Count > 0
 
@@ -357,7 +343,7 @@ Partial Public Class ApplicationForm
 													Next
 
 													Log(vbTab & "CutListItems:" & Cutlistitems, False, _ShowInfo)
-													FileHandler.WriteASCIIFileUTF8(_CutlistFilename, True, Chr(34) & Filename & Chr(34) & ";" & Cutlistitems.ToString.Replace("|", ";"))
+													FileHandler.WriteASCIIFileUTF8(_CutlistFilename, True, Chr(34) & Filename & Chr(34) & ";" & Cutlistitems.Replace("|", ";"))
 												Next
 											End If
 										Catch
@@ -391,7 +377,6 @@ Partial Public Class ApplicationForm
 										If FoundReferences.Count > 0 Then
 
 											For Each refE As DictionaryEntry In FoundReferences
-												dummy = Mid(refE.Key, InStr(refE.Key, "|") + 1)
 												' The existence check uses the first ";" field of
 												' the value after tabs and quotes are removed.
 												Dim CheckifExists As String = refE.Value.replace(vbTab, "").Replace(Chr(34), "").Split(";")(0)
@@ -433,7 +418,6 @@ Partial Public Class ApplicationForm
 
 											For Each refE As DictionaryEntry In FoundReferences
 
-												dummy = Mid(refE.Key, InStr(refE.Key, "|") + 1)
 												' Here the path is the second field. A value without
 												' ";" throws, and the Catch records the error and ends
 												' the loop for this file.
@@ -466,14 +450,11 @@ Partial Public Class ApplicationForm
 										If Not _SWPropertiesFilter.EndsWith(";") Then _SWPropertiesFilter &= ";"
 
 										For Each stProperty In stProperties
-											If (";" & _SWPropertiesFilter.ToUpper).Contains(";" & stProperty.Name.ToString.ToUpper & ";") Or _SWPropertiesFilter = ";" Or _SWPropertiesFilter.Length = 0 Then
+											If (";" & _SWPropertiesFilter.ToUpper).Contains(";" & stProperty.Name.ToUpper & ";") Or _SWPropertiesFilter = ";" Or _SWPropertiesFilter.Length = 0 Then
 												Dim testresult As String = ""
 												Dim strTempProperty1 As String = stProperty.Name.Replace(Chr(34), Chr(34) & Chr(34))
 												Dim strTempProperty2 As String = stProperty.Configuration.Replace(Chr(34), Chr(34) & Chr(34))
-												Dim strTempProperty3 As String = stProperty.Value.ToString().Replace(Chr(34), Chr(34) & Chr(34))
-												' testproptemp receives the text past 4000
-												' characters. The full value is still written below.
-												If strTempProperty3.Length > 4000 Then testproptemp = stProperty.Value.ToString.Substring(4000)
+												Dim strTempProperty3 As String = stProperty.Value.Replace(Chr(34), Chr(34) & Chr(34))
 												Dim sb As New Text.StringBuilder()
 
 												sb.Append(Chr(34) & Filename & Chr(34) & ";")

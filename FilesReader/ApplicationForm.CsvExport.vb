@@ -87,55 +87,43 @@ Partial Public Class ApplicationForm
 
         ' A disabled checkbox counts as unchecked even when its check mark is set.
         If chkSWAssemblies.Enabled And chkSWAssemblies.Checked Then
-            Dim tmpSearchPatterns = {".SLDASM", ".ASM"}.ToList
-            Dim tmpSearchPatternsAlternative = {"_SLDASM", "_ASM"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
-            SearchPatternsAlternative.AddRange(tmpSearchPatternsAlternative)
+            SearchPatterns.AddRange({".SLDASM", ".ASM"})
+            SearchPatternsAlternative.AddRange({"_SLDASM", "_ASM"})
         End If
 
         If chkSWParts.Enabled And chkSWParts.Checked Then
-            Dim tmpSearchPatterns = {".SLDPRT", ".PRT"}.ToList
-            Dim tmpSearchPatternsAlternative = {"_SLDPRT", "_PRT"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
-            SearchPatternsAlternative.AddRange(tmpSearchPatternsAlternative)
+            SearchPatterns.AddRange({".SLDPRT", ".PRT"})
+            SearchPatternsAlternative.AddRange({"_SLDPRT", "_PRT"})
         End If
 
         If chkSWDrawings.Enabled And chkSWDrawings.Checked Then
-            Dim tmpSearchPatterns = {".SLDDRW", ".DRW"}.ToList
-            Dim tmpSearchPatternsAlternative = {"_SLDDRW", "_DRW"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
-            SearchPatternsAlternative.AddRange(tmpSearchPatternsAlternative)
+            SearchPatterns.AddRange({".SLDDRW", ".DRW"})
+            SearchPatternsAlternative.AddRange({"_SLDDRW", "_DRW"})
         End If
 
         If chkInvAssemblies.Enabled And chkInvAssemblies.Checked Then
-            Dim tmpSearchPatterns = {".IAM"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
+            SearchPatterns.AddRange({".IAM"})
         End If
 
         If chkInvParts.Enabled And chkInvParts.Checked Then
-            Dim tmpSearchPatterns = {".IPT"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
+            SearchPatterns.AddRange({".IPT"})
         End If
 
         If chkInvDrawings.Enabled And chkInvDrawings.Checked Then
-            Dim tmpSearchPatterns = {".IDW", "DRW"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
+            SearchPatterns.AddRange({".IDW", "DRW"})
         End If
 
         ' If SOLIDWORKS assemblies are also selected, ".ASM" appears twice in SearchPatterns.
         If chkSEAssemblies.Enabled And chkSEAssemblies.Checked Then
-            Dim tmpSearchPatterns = {".ASM"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
+            SearchPatterns.AddRange({".ASM"})
         End If
 
         If chkSEParts.Enabled And chkSEParts.Checked Then
-            Dim tmpSearchPatterns = {".PAR", ".PSM"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
+            SearchPatterns.AddRange({".PAR", ".PSM"})
         End If
 
         If chkSEDrawings.Enabled And chkSEDrawings.Checked Then
-            Dim tmpSearchPatterns = {".DFT"}.ToList
-            SearchPatterns.AddRange(tmpSearchPatterns)
+            SearchPatterns.AddRange({".DFT"})
         End If
 
 

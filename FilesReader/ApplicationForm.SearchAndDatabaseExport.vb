@@ -22,7 +22,7 @@ Partial Public Class ApplicationForm
 
         ' Names ending in _SLDPRT, _SLDASM or _SLDDRW count as SOLIDWORKS files whatever their
         ' extension; the check is case-insensitive.
-        If (solidworksFilename.ToString.ToUpper.EndsWith("_SLDPRT") Or solidworksFilename.ToString.ToUpper.EndsWith("_SLDASM") Or solidworksFilename.ToString.ToUpper.EndsWith("_SLDDRW")) Then Return True
+        If (solidworksFilename.ToUpper.EndsWith("_SLDPRT") Or solidworksFilename.ToUpper.EndsWith("_SLDASM") Or solidworksFilename.ToUpper.EndsWith("_SLDDRW")) Then Return True
 
         ' UCase makes the extension match case-insensitive.
         Select Case UCase(System.IO.Path.GetExtension(solidworksFilename))
@@ -109,7 +109,7 @@ Partial Public Class ApplicationForm
                         Dim percentageDone As String = "(" & CStr(Me._docCounter) & " / " & CStr(Me._fileObjects.Count) & ")  " & CStr(System.Math.Round((Me._docCounter / Me._fileObjects.Count) * 100, 0)) & " %"
                         ' Text is drawn straight onto the control, so the next repaint of the bar
                         ' erases it.
-                        Using g = ctrlProgress.CreateGraphics, f As New Font("Arial", CSng(8), FontStyle.Regular)
+                        Using g = ctrlProgress.CreateGraphics, f As New Font("Arial", 8, FontStyle.Regular)
                             g.DrawString(percentageDone, f, Brushes.Black, New PointF(ctrlProgress.Width / 2 - 10, ctrlProgress.Height / 2 - 7))
                         End Using
 

@@ -310,7 +310,7 @@ Partial Public Class ApplicationForm
     End Sub
 
     Private Sub chkLogCircularReferences_CheckedChanged(sender As Object, e As EventArgs) Handles chkLogCircularReferences.CheckedChanged
-        txtLogCircularReferences.Enabled = If(chkLogCircularReferences.Checked, True, False)
+        txtLogCircularReferences.Enabled = chkLogCircularReferences.Checked
         ' Every toggle resets the path to the default built in Init, discarding any edited text.
         txtLogCircularReferences.Text = _logCircularReferences
 

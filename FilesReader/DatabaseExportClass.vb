@@ -43,7 +43,7 @@ Public Class DatabaseExportClass
                         .SetDelimiters(";")
                         .HasFieldsEnclosedInQuotes = True
                         ' The first line is the header and is skipped.
-                        Dim row = parser.ReadLine
+                        parser.ReadLine()
                         While Not .EndOfData
                             rownummer += 1
                             Dim columns() As String = .ReadFields

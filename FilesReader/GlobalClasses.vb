@@ -232,9 +232,6 @@ Public Class SEFileProperties
 
     Public Function GetAllProperties() As List(Of stProperty)
         Dim ResultList As New List(Of stProperty)
-        Dim lastName As Object = Nothing
-        Dim O As Object = Nothing
-        Dim lastProperty As Object = Nothing
         Try
             ' A missing property set throws to the outer Catch. That discards everything collected
             ' so far and returns an empty list with ErrorMessage set.
@@ -570,9 +567,6 @@ Public Class InvApprenticeServer
 
     Public Function GetAllProperties() As List(Of stProperty)
         Dim ResultList As New List(Of stProperty)
-        Dim lastName As Object = Nothing
-        Dim O As Object = Nothing
-        Dim lastProperty As Object = Nothing
         Try
             ' The set is looked up by its display name. A missing set throws to the outer Catch
             ' and the whole list comes back empty.
@@ -659,9 +653,6 @@ Public Class InvApprenticeServer
     ''' </summary>
     Private Function InvGetRefs(ByVal arrFiles() As ArrayList, ByVal mainFolder As String, ByVal SearchPathsINV() As String) As Boolean
         Dim foundInSearchPath As Boolean
-        Dim oneProperty As Object
-        Dim Prop1 As Object
-        Dim propfirst As Object
         Dim SearchPathFileName As String = Nothing
         Try
             ' With no loaded document nothing is added and the method still reports success, so

@@ -448,20 +448,6 @@ Public Class Settings
                 End If
                 Return v
 
-            Case GetType(Integer)
-                Dim v As Integer = 0
-                If Integer.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
-                    Return v
-                End If
-                Return 0
-
-            Case GetType(UInteger)
-                Dim v As UInteger = 0
-                If UInteger.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
-                    Return v
-                End If
-                Return v
-
             Case GetType(Long)
                 Dim v As Long = 0
                 If Long.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
@@ -475,13 +461,6 @@ Public Class Settings
                     Return v
                 End If
                 Return v
-
-            Case GetType(Long)
-                Dim v As Long = 0
-                If Long.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
-                    Return v
-                End If
-                Return 0
 
             Case GetType(Single)
                 Dim v As Single = 0
@@ -500,13 +479,6 @@ Public Class Settings
             Case GetType(Decimal)
                 Dim v As New Decimal()
                 If [Decimal].TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
-                    Return v
-                End If
-                Return v
-
-            Case GetType(DateTime)
-                Dim v As DateTime = DateTime.MinValue
-                If Date.TryParse(value, System.Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, v) Then
                     Return v
                 End If
                 Return v
@@ -562,7 +534,7 @@ Public Class Settings
     Public Shared Function ConvertToString(value As Object, valueType As Type) As String
         Select Case valueType
             Case GetType(Boolean)
-                Return CBool(value).ToString().ToString(System.Globalization.CultureInfo.InvariantCulture)
+                Return CBool(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Case GetType(Byte)
                 Return CByte(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -582,20 +554,11 @@ Public Class Settings
             Case GetType(UShort)
                 Return CUShort(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
-            Case GetType(Integer)
-                Return CInt(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
-
-            Case GetType(UInteger)
-                Return CUInt(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
-
             Case GetType(Long)
                 Return CLng(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Case GetType(ULong)
                 Return CULng(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
-
-            Case GetType(Long)
-                Return CLng(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Case GetType(Single)
                 Return CSng(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
@@ -605,10 +568,6 @@ Public Class Settings
 
             Case GetType(Decimal)
                 Return CDec(value).ToString(System.Globalization.CultureInfo.InvariantCulture)
-
-            Case GetType(DateTime)
-                Dim v As DateTime = CDate(value)
-                Return v.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Case GetType(DateTime)
                 Return CDate(value).ToString(System.Globalization.CultureInfo.InvariantCulture)

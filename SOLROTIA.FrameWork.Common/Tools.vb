@@ -6,10 +6,8 @@ Public Class Tools
 		Dim retData As New List(Of T)()
 		If objectCollection Is Nothing Then Return retData
 		For Each item In objectCollection
-			Dim x As Object = item
-			If x IsNot Nothing Then
-				Dim cast As T = CType(x, T)
-				retData.Add(cast)
+			If item IsNot Nothing Then
+				retData.Add(CType(item, T))
 			End If
 		Next
 		Return retData

@@ -43,20 +43,20 @@ Module Util
         ElseIf TypeOf owner Is System.Windows.Window Then
             ' A WPF window whose native window has not been created yet has a zero handle.
             Dim helper As WindowInteropHelper = New WindowInteropHelper(DirectCast(owner, System.Windows.Window))
-            window = GerFormFromHandle(helper.Handle)
+            window = GetFormFromHandle(helper.Handle)
 
         ElseIf TypeOf owner Is IntPtr Then
-            window = GerFormFromHandle(DirectCast(owner, System.IntPtr))
+            window = GetFormFromHandle(DirectCast(owner, System.IntPtr))
 
         ElseIf TypeOf owner Is Integer Then
-            window = GerFormFromHandle(New IntPtr(CInt(owner)))
+            window = GetFormFromHandle(New IntPtr(CInt(owner)))
 
         End If
 
         Return window
     End Function
 
-    Private Function GerFormFromHandle(ByVal handle As IntPtr) As System.Windows.Forms.IWin32Window
+    Private Function GetFormFromHandle(ByVal handle As IntPtr) As System.Windows.Forms.IWin32Window
         ' Any exception from wrapping the handle gives Nothing instead of propagating.
         Try
             Dim nw As New System.Windows.Forms.NativeWindow()
@@ -143,9 +143,9 @@ Public Class Window
             Dim s As FormWindowState = FormWindowState.Normal
             Dim vp As Integer = Val(param(4))
             Select Case vp
-                Case 1
+                Case WinStateEnum.Minimized
                     s = FormWindowState.Minimized
-                Case 2
+                Case WinStateEnum.Maximized
                     s = FormWindowState.Maximized
             End Select
 
@@ -267,9 +267,9 @@ Public Class Window
             Dim s As Windows.WindowState = Windows.WindowState.Normal
             Dim vp As Integer = Val(param(4))
             Select Case vp
-                Case 1
+                Case WinStateEnum.Minimized
                     s = Windows.WindowState.Minimized
-                Case 2
+                Case WinStateEnum.Maximized
                     s = Windows.WindowState.Maximized
             End Select
 

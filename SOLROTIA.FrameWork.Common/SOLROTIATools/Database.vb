@@ -369,7 +369,7 @@ case_else:
         ''' </summary>
         Friend Shared Function MoreThanOneSpecified(tool As SolrotiaTool) As Boolean
             Dim toolVal = CInt(tool)
-            If CInt(tool) = 0 Then
+            If tool = SolrotiaTool.All Then
                 Return True
             ElseIf toolVal < 0 Then
                 Return True
@@ -397,7 +397,7 @@ case_else:
 
 
             ' -1 yields an empty list, so Check and Create then run no table checks.
-            If tool = -1 Then
+            If tool = SolrotiaTool.None Then
                 Return result
             End If
 
@@ -410,7 +410,7 @@ case_else:
             For Each t In implementers
                 Dim obj = TryCast(t.GetConstructor(New Type(-1) {}).Invoke(New Object(-1) {}), Tablescheck.ITablesCheck)
                 ' All (0) takes every implementer; otherwise any shared flag bit selects it.
-                If tool = 0 OrElse (tool And obj.Tool) > 0 Then result.Add(obj)
+                If tool = SolrotiaTool.All OrElse (tool And obj.Tool) > 0 Then result.Add(obj)
             Next
 
             Return result

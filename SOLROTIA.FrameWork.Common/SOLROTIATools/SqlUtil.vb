@@ -449,8 +449,7 @@ Namespace SOLROTIATools
                 returnError = ex
                 ' If any error in the collection has number 4060, the result is DatabaseNotExists.
                 ' Every other SQL error becomes ConnectionError.
-                If ex.Errors.Cast(Of Object).Select(Function(e) DirectCast(e, SqlError)) _
-                  .Where(Function(e) e.Number = 4060).Count > 0 Then
+                If ex.Errors.Cast(Of SqlError).Where(Function(e) e.Number = 4060).Count > 0 Then
                     Return ConnectResult.DatabaseNotExists
                 Else
                     Return ConnectResult.ConnectionError

@@ -18,7 +18,7 @@ Partial Public Class ApplicationForm
         FileHandler.WriteASCIIFileUTF8(ApplicationForm._errorFilename, True, filename & ";" & ErrorText)
     End Sub
 
-    Public Function IsSolidworksFile(ByVal solidworksFilename As String) As String
+    Public Function IsSolidworksFile(ByVal solidworksFilename As String) As Boolean
 
         ' Names ending in _SLDPRT, _SLDASM or _SLDDRW count as SOLIDWORKS files whatever their
         ' extension; the check is case-insensitive.

@@ -95,7 +95,7 @@ Public Class CsvExportTests
         Return String.Join(";", fields.Select(Function(f) """" & f & """"))
     End Function
 
-    Private Function S(relative As String) As String
+    Private Function InScan(relative As String) As String
         Return Path.Combine(_scan, relative)
     End Function
 
@@ -106,20 +106,20 @@ Public Class CsvExportTests
 
         Assert.StartsWith("FilesReader: Finished", _form.Text)
         Assert.Equal(11, Csv("AllDocumentFiles.csv").Length)
-        Assert.Equal({Q(S("asm/frame.iam"), "2024"), Q(S("asm/frame.idw"), "2024"), Q(S("parts/bolt.ipt"), "2023"), Q(S("parts/plate.ipt"), "2023")},
+        Assert.Equal({Q(InScan("asm/frame.iam"), "2024"), Q(InScan("asm/frame.idw"), "2024"), Q(InScan("parts/bolt.ipt"), "2023"), Q(InScan("parts/plate.ipt"), "2023")},
                      Csv("InvDocVersions.csv").Skip(1).OrderBy(Function(l) l, StringComparer.Ordinal))
-        Assert.Contains(Q(S("parts/plate.ipt"), "True"), Csv("InvDociFactory.csv"))
-        Assert.Contains(Q(S("asm/frame.iam"), S("parts/washer.ipt"), "False", ""), Csv("InvDocReferences.csv"))
-        Assert.Contains(Q(S("asm/frame.idw"), S("asm/frame.iam"), "True", ""), Csv("InvDocReferences.csv"))
-        Assert.Contains(Q(S("parts/bolt.ipt"), "Part Number", "Design Tracking Properties", "P-1"), Csv("InvDocProperties.csv"))
+        Assert.Contains(Q(InScan("parts/plate.ipt"), "True"), Csv("InvDociFactory.csv"))
+        Assert.Contains(Q(InScan("asm/frame.iam"), InScan("parts/washer.ipt"), "False", ""), Csv("InvDocReferences.csv"))
+        Assert.Contains(Q(InScan("asm/frame.idw"), InScan("asm/frame.iam"), "True", ""), Csv("InvDocReferences.csv"))
+        Assert.Contains(Q(InScan("parts/bolt.ipt"), "Part Number", "Design Tracking Properties", "P-1"), Csv("InvDocProperties.csv"))
         Assert.Equal({"Title", "Finish", "Document Number", "Material"},
-                     Csv("SEDocProperties.csv").Where(Function(l) l.StartsWith(Q(S("se/bracket.par")))).Select(Function(l) l.Split(";"c)(1).Trim(""""c)))
+                     Csv("SEDocProperties.csv").Where(Function(l) l.StartsWith(Q(InScan("se/bracket.par")))).Select(Function(l) l.Split(";"c)(1).Trim(""""c)))
         Assert.Equal(Q("FullFilename", "VariableName", "Configurationname;", "VariableValue", "Error_Flag", "Comment") & ";", Csv("SEDocProperties.csv")(0))
-        Assert.Contains(Q(S("se/bracket.par"), "Finish", "Solid Edge Custom Properties", "Painted", "0", "") & ";", Csv("SEDocProperties.csv"))
-        Assert.Equal({Q(S("se/frame.asm"), S("se/bracket.par")), Q(S("se/frame.asm"), S("se/gone.par")), Q(S("se/frame.dft"), S("se/frame.asm"))},
+        Assert.Contains(Q(InScan("se/bracket.par"), "Finish", "Solid Edge Custom Properties", "Painted", "0", "") & ";", Csv("SEDocProperties.csv"))
+        Assert.Equal({Q(InScan("se/frame.asm"), InScan("se/bracket.par")), Q(InScan("se/frame.asm"), InScan("se/gone.par")), Q(InScan("se/frame.dft"), InScan("se/frame.asm"))},
                      Csv("SEDocReferences.csv").Skip(1).OrderBy(Function(l) l, StringComparer.Ordinal))
         Assert.Empty(Directory.GetFiles(Path.GetTempPath(), "*FRAME.ASM"))
-        Assert.Single(Csv("DocErrors.csv").Skip(1), Function(l) l.StartsWith(S("se/old.psm") & ";"))
+        Assert.Single(Csv("DocErrors.csv").Skip(1), Function(l) l.StartsWith(InScan("se/old.psm") & ";"))
     End Sub
 
     <Fact>
@@ -129,10 +129,10 @@ Public Class CsvExportTests
         Dim versions = Csv("InvDocVersions.csv"), properties = Csv("SEDocProperties.csv")
 
         AnswerNextMessage(DialogResult.No)
-        Drop(S("parts/bolt.ipt"), S("se/bracket.par"))
+        Drop(InScan("parts/bolt.ipt"), InScan("se/bracket.par"))
 
-        Assert.Equal(versions.Concat({Q(S("parts/bolt.ipt"), "2023")}), Csv("InvDocVersions.csv"))
-        Assert.Equal(properties.Concat(properties.Where(Function(l) l.StartsWith(Q(S("se/bracket.par"))))), Csv("SEDocProperties.csv"))
+        Assert.Equal(versions.Concat({Q(InScan("parts/bolt.ipt"), "2023")}), Csv("InvDocVersions.csv"))
+        Assert.Equal(properties.Concat(properties.Where(Function(l) l.StartsWith(Q(InScan("se/bracket.par"))))), Csv("SEDocProperties.csv"))
     End Sub
 
     <Fact>
@@ -161,7 +161,7 @@ Public Class CsvExportTests
     <Fact>
     Public Sub TheOverwritePromptRewritesAppendsOrCancels()
         Doc("bolt.ipt", Inventor("2023", False))
-        Dim header = Q("FullFilename", "InventorRelease"), row = Q(S("bolt.ipt"), "2023")
+        Dim header = Q("FullFilename", "InventorRelease"), row = Q(InScan("bolt.ipt"), "2023")
 
         Start()
         Assert.Equal({header, row}, Csv("InvDocVersions.csv"))
@@ -200,14 +200,14 @@ Public Class CsvExportTests
         File.WriteAllText(Path.Combine(pool, "washer.ipt"), "")
 
         Start()
-        Assert.Equal({Q(frame, S("bolt.ipt"), "True", ""), Q(frame, S("washer.ipt"), "False", "")},
+        Assert.Equal({Q(frame, InScan("bolt.ipt"), "True", ""), Q(frame, InScan("washer.ipt"), "False", "")},
                      Csv("InvDocReferences.csv").Skip(1).OrderBy(Function(l) l, StringComparer.Ordinal))
 
         Ctl(Of CheckBox)(_form, "chkINVforUpgradePool").Checked = True
         Ctl(Of TextBox)(_form, "txtINVPoolfolder").Text = "/no/such/folder;" & pool
         AnswerNextMessage(DialogResult.Yes)
         Start()
-        Assert.Contains(Q(frame, S("washer.ipt"), "False", pool & "\washer.ipt", ""), Csv("InvDocReferences.csv"))
+        Assert.Contains(Q(frame, InScan("washer.ipt"), "False", pool & "\washer.ipt", ""), Csv("InvDocReferences.csv"))
     End Sub
 
     <Fact>

@@ -15,7 +15,6 @@ Partial Public Class ApplicationForm
 	''' </summary>
 	Public Function AnalyseFile(ByVal Filename As String, ByVal arrFiles As System.Collections.ArrayList(), ByVal mainFolder As String) As Boolean
 		Dim FoundReferences As Hashtable = Nothing
-		Dim arrFilesToUpgrade As Hashtable = Nothing
 		Dim Drawingstable As Hashtable = Nothing
 		Dim AllProperties As Hashtable = Nothing
 		Dim stProperties As New List(Of SWDocumentManager.stProperty)

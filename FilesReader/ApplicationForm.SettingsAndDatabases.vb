@@ -140,8 +140,6 @@ Partial Public Class ApplicationForm
     ''' </summary>
     Private Sub ExitApp()
 
-        Dim configFile As String = Application.StartupPath & "\FilesReader.exe.config"
-
         My.Settings.ScanPath = txtScanPath.Text
 
         ' Files to be scanned

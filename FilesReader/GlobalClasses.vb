@@ -461,9 +461,6 @@ Public Class SolidEdgeRevisionManager
 
         Dim lnkdocs As RevisionManager.LinkedDocuments = Nothing
         Dim linkdoc As RevisionManager.Document = Nothing
-        Dim linkdocname As RevisionManager.Document = Nothing
-        Dim lnkdocpath As Object = Nothing
-        Dim lnkdocbitmap As Object = Nothing
 
 
         Try

@@ -425,7 +425,7 @@ Public Class Settings
                 If Integer.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(UInteger)
                 Dim v As UInteger = 0
@@ -453,7 +453,7 @@ Public Class Settings
                 If Long.TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(ULong)
                 Dim v As ULong = 0
@@ -467,14 +467,14 @@ Public Class Settings
                 If [Single].TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(Double)
                 Dim v As Double = 0!
                 If [Double].TryParse(value, Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, v) Then
                     Return v
                 End If
-                Return 0
+                Return v
 
             Case GetType(Decimal)
                 Dim v As New Decimal()

@@ -86,6 +86,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub UnreadableTextsGiveTheTypesDefaultAndUnknownTypesAreRefused()
         Assert.Equal(0, ConvertFromString("many", GetType(Integer)))
+        Assert.IsType(Of Double)(ConvertFromString("many", GetType(Double)))
         Assert.Equal(False, ConvertFromString("maybe", GetType(Boolean)))
         Assert.Equal(Mode.Off, ConvertFromString("7", GetType(Mode)))
         Assert.Throws(Of NotImplementedException)(Function() ConvertFromString("1", GetType(Uri)))

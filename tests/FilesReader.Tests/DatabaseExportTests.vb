@@ -225,11 +225,6 @@ Public Class DatabaseExportTests
         Assert.Empty(DatabaseWindow.Query(db, "SELECT name FROM sys.objects WHERE name LIKE 'FilesReader%'").Rows)
     End Sub
 
-    ''' <summary>A stand-in document of any CAD system.</summary>
-    Private Shared Sub Cad(folder As String, name As String, ParamArray lines As String())
-        File.WriteAllLines(Path.Combine(folder, name), {"CAD STAND-IN DOCUMENT"}.Concat(lines))
-    End Sub
-
     ''' <summary>An Inventor stand-in document with its property sets; its references follow.</summary>
     Private Shared ReadOnly Inv As String() = {"[Document]", "Version=2024", "[Properties:Inventor Summary Information]", "Title=T", "[Properties:Inventor User Defined Properties]",
                                                "[Properties:Design Tracking Properties]", "Part Number=P-1", "[References]"}
@@ -244,11 +239,11 @@ Public Class DatabaseExportTests
         _w.WithScanOf(
             Sub(f)
                 DatabaseWindow.Doc(f, "Top.SLDASM", "Bolt.SLDPRT") : DatabaseWindow.Doc(f, "Bolt.SLDPRT")
-                Cad(f, "frame.idw", Inv.Concat({"frame.iam"}).ToArray()) : Cad(f, "frame.iam", Inv.Concat({"sub.iam", "plate.ipt"}).ToArray())
-                Cad(f, "sub.iam", Inv.Concat({"plate.ipt"}).ToArray()) : Cad(f, "plate.ipt", Inv)
+                SolidWorksFolder.Doc(f, "frame.idw", Inv.Concat({"frame.iam"}).ToArray()) : SolidWorksFolder.Doc(f, "frame.iam", Inv.Concat({"sub.iam", "plate.ipt"}).ToArray())
+                SolidWorksFolder.Doc(f, "sub.iam", Inv.Concat({"plate.ipt"}).ToArray()) : SolidWorksFolder.Doc(f, "plate.ipt", Inv)
                 Dim se = {"[Properties:SummaryInformation]", "Title=T", "[Properties:Custom]", "Finish=Painted", "[Properties:ProjectInformation]",
                           "[Properties:MechanicalModeling]", "[References]"}
-                Cad(f, "bracket.par", se) : Cad(f, "frame.asm", se.Concat({Path.Combine(f, "bracket.par")}).ToArray())
+                SolidWorksFolder.Doc(f, "bracket.par", se) : SolidWorksFolder.Doc(f, "frame.asm", se.Concat({Path.Combine(f, "bracket.par")}).ToArray())
             End Sub,
             Sub()
                 Dim inventor As New Dictionary(Of String, Object) From {{"frame.idw", 1}, {"frame.iam", 2}, {"sub.iam", 3}, {"plate.ipt", 999}}
@@ -311,8 +306,8 @@ Public Class DatabaseExportTests
         Dim pool = Directory.CreateDirectory(Path.Combine(_w.Root, "pool")).FullName, search = Ctl(Of CheckBox)(_w.Form, "chkINVforUpgradePool")
         _w.WithScanOf(
             Sub(f)
-                Cad(f, "asm.idw", Inv.Concat({"asm.iam"}).ToArray()) : Cad(f, "asm.iam", Inv.Concat({"old/bolt.ipt", "nut.ipt"}).ToArray())
-                Cad(f, "nut.ipt", Inv) : Cad(pool, "bolt.ipt", Inv)
+                SolidWorksFolder.Doc(f, "asm.idw", Inv.Concat({"asm.iam"}).ToArray()) : SolidWorksFolder.Doc(f, "asm.iam", Inv.Concat({"old/bolt.ipt", "nut.ipt"}).ToArray())
+                SolidWorksFolder.Doc(f, "nut.ipt", Inv) : SolidWorksFolder.Doc(pool, "bolt.ipt", Inv)
                 search.Checked = True
                 Ctl(Of TextBox)(_w.Form, "txtINVPoolfolder").Text = pool
             End Sub,
